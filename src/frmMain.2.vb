@@ -1,0 +1,406 @@
+#Region "usings"
+Imports System.Runtime.InteropServices
+Imports System.Threading
+Imports System.Windows.Forms.Form
+
+Imports System.Drawing.Imaging
+Imports Microsoft.FlightSimulator.SimConnect
+#End Region
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+#Region "Declares"
+    Public Sub SafeView(ByVal CamEnum As System.Enum)
+        If (optSelectByClick.Checked = True) Then
+            ' AppActivate matches the simulator by window title and raises ArgumentException if no
+            ' window has that title.
+            AppActivate("Microsoft Flight Simulator X")
+            UpdateClickCoords()
+            OriginalPos(False)
+            ' View linking is toggled off here and toggled again below. The two calls must stay
+            ' paired so linking ends in the state it started in, and a camera change on one eye
+            ' view does not carry over to the other.
+            SimCon(frmMain.EVENT_ID.EVENT_LinkingToggle, False)
+            ' Clicking left then right leaves the right view focused for the first camera event.
+            ' The left click that follows aims the second event at the left view.
+            SelectLeft()
+            SelectRight()
+            SimCon(CamEnum, True)
+            SelectLeft()
+            SimCon(CamEnum, True)
+            SimCon(frmMain.EVENT_ID.EVENT_LinkingToggle, False)
+            ' The final left/right pair ends with the right view focused, the same as before the
+            ' camera events.
+            SelectLeft()
+            SelectRight()
+            OriginalPos(True)
+        Else
+            AppActivate("Microsoft Flight Simulator X")
+            SimCon(frmMain.EVENT_ID.EVENT_LinkingToggle, False)
+            ' Runs the same three-step Ctrl+Tab cycle before the events as after them, so view
+            ' focus moves the same way on both sides of the camera changes.
+            TabViews(3)
+            SimCon(CamEnum, True)
+            ' Each 200 ms pause lets the simulator act on a keystroke or event before the next one
+            ' arrives.
+            DelayFor(200)
+            SendKeys.SendWait("^{TAB}")
+            DelayFor(200)
+            SimCon(CamEnum, True)
+            DelayFor(200)
+            SendKeys.SendWait("^{TAB}")
+            DelayFor(200)
+            SimCon(CamEnum, True)
+            DelayFor(200)
+            SimCon(frmMain.EVENT_ID.EVENT_LinkingToggle, False)
+            TabViews(3)
+            ' SelectMain runs only when head tracking is checked; otherwise focus stays where the
+            ' last Ctrl+Tab left it.
+            If (chkUsingHeadTracking.CheckState = CheckState.Checked) Then
+                SelectMain()
+            End If
+        End If
+    End Sub
+
+    Public Sub SafeZoomIn()
+        ' Set before the first zoom event is sent and cleared only after both branches finish.
+        ZoomingInProgress = True
+        If (optSelectByClick.Checked = True) Then
+            AppActivate("Microsoft Flight Simulator X")
+            UpdateClickCoords()
+            OriginalPos(False)
+            SelectLeft()
+            ' Click mode zooms the left and right views separately and does not toggle linking the
+            ' way SafeView does.
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomIn, True)
+            SelectRight()
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomIn, True)
+            OriginalPos(True)
+        Else
+            AppActivate("Microsoft Flight Simulator X")
+            ' Sends three zoom events, one at each stop of the Ctrl+Tab cycle, so each view
+            ' reached gets one zoom step.
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomIn, True)
+            DelayFor(200)
+            SendKeys.SendWait("^{TAB}")
+            DelayFor(200)
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomIn, True)
+            DelayFor(200)
+            SendKeys.SendWait("^{TAB}")
+            DelayFor(200)
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomIn, True)
+            DelayFor(200)
+            SendKeys.SendWait("^{TAB}")
+            If (chkUsingHeadTracking.CheckState = CheckState.Checked) Then
+                SelectMain()
+            End If
+        End If
+        ZoomingInProgress = False
+    End Sub
+
+    Public Sub SafeZoomOut()
+        ZoomingInProgress = True
+        If (optSelectByClick.Checked = True) Then
+            AppActivate("Microsoft Flight Simulator X")
+            UpdateClickCoords()
+            OriginalPos(False)
+            SelectLeft()
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomOut, True)
+            SelectRight()
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomOut, True)
+            OriginalPos(True)
+        Else
+            AppActivate("Microsoft Flight Simulator X")
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomOut, True)
+            DelayFor(200)
+            SendKeys.SendWait("^{TAB}")
+            DelayFor(200)
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomOut, True)
+            DelayFor(200)
+            SendKeys.SendWait("^{TAB}")
+            DelayFor(200)
+            SimCon(frmMain.EVENT_ID.EVENT_ZoomOut, True)
+            DelayFor(200)
+            SendKeys.SendWait("^{TAB}")
+            If (chkUsingHeadTracking.CheckState = CheckState.Checked) Then
+                SelectMain()
+            End If
+        End If
+        ZoomingInProgress = False
+    End Sub
+
+    ''' <summary>
+    ''' Each Ctrl+Tab is followed by a 200 ms pause. A ViewCount of zero or less sends nothing.
+    ''' </summary>
+    Public Sub TabViews(ByVal ViewCount As Integer)
+        Dim i As Integer
+
+        For i = 1 To ViewCount
+            SendKeys.SendWait("^{TAB}")
+            DelayFor(200)
+        Next
+    End Sub
+
+    Public Sub SelectLeft()
+        ' Call the Windows API mouse_event() to simulate the mouse left click
+        Dim MOUSEEVENTF_LEFTDOWNUP As Integer = &H2 Or &H4
+        Cursor.Position = ViewPointL
+        mouse_event(MOUSEEVENTF_LEFTDOWNUP, Cursor.Position.X, Cursor.Position.Y, 0, 0)
+        ' The 800 ms pause gives the clicked view time to take focus before the next event or
+        ' click.
+        DelayFor(800)
+    End Sub
+    Public Sub SelectRight()
+        ' Call the Windows API mouse_event() to simulate the mouse left click
+        Dim MOUSEEVENTF_LEFTDOWNUP As Integer = &H2 Or &H4
+        Cursor.Position = ViewPointR
+        mouse_event(MOUSEEVENTF_LEFTDOWNUP, Cursor.Position.X, Cursor.Position.Y, 0, 0)
+        DelayFor(800)
+    End Sub
+
+    ''' <summary>
+    ''' Holds one saved cursor point in Static locals that persist between calls. Call with False
+    ''' before the clicks and True after; a second False call before the True call overwrites the
+    ''' first point.
+    ''' </summary>
+    Public Sub OriginalPos(ByVal Returning As Boolean)
+        Static OriginalPointX As Integer
+        Static OriginalPointY As Integer
+
+        If Returning = False Then
+            OriginalPointX = Cursor.Position.X
+            OriginalPointY = Cursor.Position.Y
+        Else
+            Dim CursorReturnPoint As New Point(OriginalPointX, OriginalPointY)
+            Cursor.Position = CursorReturnPoint
+        End If
+
+    End Sub
+
+#Region "Private Subs"
+
+    Public fsx_simconnect As Microsoft.FlightSimulator.SimConnect.SimConnect     ' use this line for FSX
+    Private Const WM_USER_SIMCONNECT As Integer = &H402
+
+    Public ViewPointL As Point
+    Public ViewPointR As Point
+
+    Public Previous3DViewStr As String
+
+    Public ZoomingInProgress As Boolean
+
+    Private Declare Ansi Sub mouse_event Lib "user32.dll" (ByVal dwFlags As Integer, ByVal dx As Integer, ByVal dy As Integer, ByVal cButtons As Integer, ByVal dwExtraInfo As Integer)
+
+    ''' <summary>
+    ''' SimConnect posts WM_USER_SIMCONNECT (&amp;H402, WM_USER + 2) to this window when data is
+    ''' waiting. ReceiveMessage then raises the handlers on the UI thread. The null check covers the
+    ''' message arriving while no connection object exists.
+    ''' </summary>
+    Protected Overrides Sub DefWndProc(ByRef m As System.Windows.Forms.Message)
+        If m.Msg = WM_USER_SIMCONNECT Then
+            If fsx_simconnect IsNot Nothing Then
+                fsx_simconnect.ReceiveMessage()
+            End If
+        Else
+            MyBase.DefWndProc(m)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Does nothing if a connection object already exists. Only a COMException, as raised when the
+    ''' simulator cannot be reached, is caught here; any other exception propagates.
+    ''' </summary>
+    Public Sub connectfsx(ByVal hwnd As IntPtr)
+
+        ' Create an object to use for SimConnect
+
+        If (fsx_simconnect Is Nothing) Then
+            ' Try to connect to FSX
+            Try
+                ' Defines application name, window handle, message to process, event handler thread, and config index 
+                fsx_simconnect = New Microsoft.FlightSimulator.SimConnect.SimConnect("FSX-Connect2", hwnd, WM_USER_SIMCONNECT, Nothing, 0)
+
+                ' Hook up control messages 
+                AddHandler fsx_simconnect.OnRecvOpen, New SimConnect.RecvOpenEventHandler(AddressOf simconnect_OnRecvOpen)
+                ' Handlers are attached before any mapping or subscription, so no reply is
+                ' dispatched without a handler.
+                AddHandler fsx_simconnect.OnRecvQuit, New SimConnect.RecvQuitEventHandler(AddressOf simconnect_OnRecvQuit)
+                AddHandler fsx_simconnect.OnRecvEvent, New SimConnect.RecvEventEventHandler(AddressOf simconnect_OnRecvEvent)
+                ' Receives the filename form of the FlightLoaded system event subscribed below.
+                AddHandler fsx_simconnect.OnRecvEventFilename, AddressOf simconnect_OnRecvLoad  ' Receive event when a flight / FSSF loads
+                AddHandler fsx_simconnect.OnRecvException, New SimConnect.RecvExceptionEventHandler(AddressOf simconnect_OnRecvException)
+
+                ' Map an event to a client defined ID
+
+                '   Seat preset cameras
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Cam_3DVC, "VIEW_CAMERA_SELECT_9")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Cam_3DSpot, "VIEW_CAMERA_SELECT_8")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Cam_3DLockedSpot, "VIEW_CAMERA_SELECT_7")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Cam_3DTower, "VIEW_CAMERA_SELECT_6")
+
+                '   Zoom
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ZoomIn, "ZOOM_IN")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ZoomOut, "ZOOM_OUT")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ZoomInFine, "ZOOM_IN_FINE")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ZoomOutFine, "ZOOM_OUT_FINE")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ZoomPlus, "ZOOM_PLUS")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ZoomMinus, "ZOOM_MINUS")
+
+                '   Preset views
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_NextSubView, "NEXT_SUB_VIEW")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PrevSubView, "PREV_SUB_VIEW")
+
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ViewForward, "VIEW_FORWARD")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ViewRear, "VIEW_REAR")
+
+                '   Pan
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanUp, "PAN_UP")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanDown, "PAN_DOWN")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanLeftUp, "PAN_LEFT_UP")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanLeftDown, "PAN_LEFT_DOWN")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanRightUp, "PAN_RIGHT_UP")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanRightDown, "PAN_RIGHT_DOWN")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanTiltLeft, "PAN_TILT_LEFT")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanTiltRight, "PAN_TILT_RIGHT")
+
+                ' The sim event name is read from Previous3DViewStr when connectfsx runs. Set it
+                ' before connecting; changing it later does not remap the event.
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ViewMode, Previous3DViewStr)
+
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_EyePointLeft, "EYEPOINT_LEFT")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_EyePointRight, "EYEPOINT_RIGHT")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_EyePointReset, "EYEPOINT_RESET")
+
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_LinkingSet, "VIEW_LINKING_SET")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_LinkingToggle, "VIEW_LINKING_TOGGLE")
+
+                '   Core reset features
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_ViewReset, "VIEW_RESET")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanLeft, "PAN_LEFT")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanRight, "PAN_RIGHT")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.EVENT_PanReset, "PAN_RESET")
+
+                '   Menu events
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubSTART, "")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubSTOP, "")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubSHOW, "")
+
+                '   Linking
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubLINKINGOFF, "")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubLINKINGON, "")
+
+                '   Not 3D
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubSELECTRIGHT, "")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubSELECTLEFT, "")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubZOOMRIGHTIN, "")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubZOOMRIGHTOUT, "")
+
+                '   Resets - zero the current perspective only 
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubRESETCURRENT, "")
+                fsx_simconnect.MapClientEventToSimEvent(EVENT_ID.Menu_SubQUICKVCRESET, "")
+
+                ' The 'Notified Group' contains the camera, zoom, view and pan events
+                ' The 'Menu Group' contains the menu system events
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.Cam_3DVC, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.Cam_3DSpot, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.Cam_3DLockedSpot, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.Cam_3DTower, True)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ZoomIn, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ZoomOut, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ZoomInFine, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ZoomOutFine, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ZoomPlus, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ZoomMinus, True)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_NextSubView, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PrevSubView, True)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ViewForward, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ViewRear, True)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PanUp, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PanDown, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PanLeftUp, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PanLeftDown, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PanRightUp, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PanRightDown, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PanTiltLeft, True)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_PanTiltRight, True)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.NotifiedGroup, EVENT_ID.EVENT_ViewMode, True)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_MAINMENU, False)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubSTART, False)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubSTOP, False)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubSHOW, False)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubLINKINGOFF, False)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubLINKINGON, False)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubSELECTRIGHT, False)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubSELECTLEFT, False)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubZOOMRIGHTIN, False)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubZOOMRIGHTOUT, False)
+
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubRESETCURRENT, False)
+                fsx_simconnect.AddClientEventToNotificationGroup(InputGroupID.MenuGroup, EVENT_ID.Menu_SubQUICKVCRESET, False)
+
+                fsx_simconnect.MenuAddItem("FSX Native 3D", EVENT_ID.Menu_MAINMENU, 1)
+
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Start 3D", EVENT_ID.Menu_SubSTART, 0)
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Stop 3D", EVENT_ID.Menu_SubSTOP, 0)
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Show 3D Window", EVENT_ID.Menu_SubSHOW, 0)
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Linking Off", EVENT_ID.Menu_SubLINKINGOFF, 0)
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Linking On", EVENT_ID.Menu_SubLINKINGON, 0)
+
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Select R Eye View", EVENT_ID.Menu_SubSELECTRIGHT, 0)
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Select L Eye View", EVENT_ID.Menu_SubSELECTLEFT, 0)
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Zoom R View In", EVENT_ID.Menu_SubZOOMRIGHTIN, 0)
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Zoom R View Out", EVENT_ID.Menu_SubZOOMRIGHTOUT, 0)
+
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Zero This Perspective", EVENT_ID.Menu_SubRESETCURRENT, 0)
+                fsx_simconnect.MenuAddSubItem(EVENT_ID.Menu_MAINMENU, "Quick VC Reset", EVENT_ID.Menu_SubQUICKVCRESET, 0)
+
+                ' The list repeats the in-sim submenu labels in the same order. Change both lists
+                ' together.
+                lstMenu.Items.Add("Start 3D")
+                lstMenu.Items.Add("Stop 3D")
+                lstMenu.Items.Add("Show 3D Window")
+                lstMenu.Items.Add("Linking Off")
+                lstMenu.Items.Add("Linking On")
+                lstMenu.Items.Add("Select R Eye View")
+                lstMenu.Items.Add("Select L Eye View")
+                lstMenu.Items.Add("Zoom R View In")
+                lstMenu.Items.Add("Zoom R View Out")
+                lstMenu.Items.Add("Zero This Perspective")
+                lstMenu.Items.Add("Quick VC Reset")
+
+                'subscribe to simconnect System events
+                fsx_simconnect.SubscribeToSystemEvent(EVENT_ID.SYSTEM_SIMSTART, "SimStart")
+                fsx_simconnect.SubscribeToSystemEvent(EVENT_ID.SYSTEM_SIMSTOP, "SimStop")
+                fsx_simconnect.SubscribeToSystemEvent(EVENT_ID.SYSTEM_FILE, "FlightLoaded")
+
+                ' first setting basic group status then setting its priority
+                fsx_simconnect.SetInputGroupState(InputGroupID.NotifiedGroup, SIMCONNECT_STATE.OFF)
+                ' 4000000000 is SimConnect's lowest group priority, so this client gets these
+                ' events after higher-priority clients.
+                fsx_simconnect.SetNotificationGroupPriority(InputGroupID.NotifiedGroup, 4000000000UI)
+
+                fsx_simconnect.SetInputGroupState(InputGroupID.MenuGroup, UInteger.MaxValue)
+
+            Catch ex As System.Runtime.InteropServices.COMException
+                ' On failure the label and click indicator turn tomato, and fsx_simconnect stays
+                ' Nothing if the constructor threw, so a later call can retry.
+                ConnectSimconnect.Text = "Simconnect Disconnected"
+                ConnectSimconnect.BackColor = Color.Tomato
+                lblClick.BackColor = Color.Tomato
+            End Try
+        End If
+    End Sub
+
+#End Region
+
+#End Region
+End Class
