@@ -142,6 +142,44 @@ Partial Public Class frmMain
         Next
     End Sub
 
+    ''' <summary>
+    ''' Sets the click points of SelectLeft and SelectRight from the simulator window's rectangle, at
+    ''' the fractions StartCapture uses on the screen. Without a simulator window they stay as they are.
+    ''' </summary>
+    Public Sub UpdateClickCoords()
+        Dim FSXRect As RECT
+        If hwndFSX = Nothing OrElse GetWindowRect(hwndFSX, FSXRect) = False Then Exit Sub
+        Dim Width As Integer = FSXRect.Right - FSXRect.Left
+        Dim Height As Integer = FSXRect.Bottom - FSXRect.Top
+        If Mode3D = 0 Then
+            ViewPointL = New Point(FSXRect.Left + Width / 4, FSXRect.Top + Height * 3 / 4)
+            ViewPointR = New Point(FSXRect.Left + Width * 3 / 4, FSXRect.Top + Height * 3 / 4)
+        Else
+            ViewPointL = New Point(FSXRect.Left + Width / 4, FSXRect.Top + Height / 4)
+            ViewPointR = New Point(FSXRect.Left + Width / 4, FSXRect.Top + Height * 3 / 4)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Sends EventID to the simulator for the user aircraft. With WaitAfter the simulator is given
+    ''' time to act on it before the caller clicks or sends keys again.
+    ''' </summary>
+    Public Sub SimCon(ByVal EventID As System.Enum, ByVal WaitAfter As Boolean)
+        fsx_simconnect.TransmitClientEvent(SimConnect.SIMCONNECT_OBJECT_ID_USER, EventID, 0, SIMCONNECT_GROUP_PRIORITY.HIGHEST, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+        If WaitAfter Then DelayFor(200)
+    End Sub
+
+    ''' <summary>
+    ''' Waits Milliseconds scaled by DelayFactor (a percentage), handling the program's messages
+    ''' meanwhile, so SimConnect messages and keys are processed during the wait.
+    ''' </summary>
+    Public Sub DelayFor(ByVal Milliseconds As Integer)
+        Dim Waited As Stopwatch = Stopwatch.StartNew()
+        Do While Waited.ElapsedMilliseconds < Milliseconds * DelayFactor / 100
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop
+    End Sub
     Public Sub SelectLeft()
         ' Call the Windows API mouse_event() to simulate the mouse left click
         Dim MOUSEEVENTF_LEFTDOWNUP As Integer = &H2 Or &H4
@@ -191,6 +229,26 @@ Partial Public Class frmMain
     Public ZoomingInProgress As Boolean
 
     Private Declare Ansi Sub mouse_event Lib "user32.dll" (ByVal dwFlags As Integer, ByVal dx As Integer, ByVal dy As Integer, ByVal cButtons As Integer, ByVal dwExtraInfo As Integer)
+    Private Declare Ansi Function FindWindowByCaption Lib "user32.dll" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    Private Declare Ansi Function MoveWindow Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal x As Integer, ByVal y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal bRepaint As Boolean) As Boolean
+    Private Declare Ansi Function ShowWindow Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
+    Private Declare Ansi Function GetWindowRect Lib "user32.dll" (ByVal hWnd As IntPtr, ByRef lpRect As RECT) As Boolean
+    Private Declare Ansi Function GetClassName Lib "user32.dll" Alias "GetClassNameA" (ByVal hWnd As IntPtr, ByVal lpClassName As String, ByVal nMaxCount As Integer) As Integer
+    Private Declare Ansi Function GetWindowText Lib "user32.dll" Alias "GetWindowTextA" (ByVal hWnd As IntPtr, ByVal lpString As String, ByVal cch As Integer) As Integer
+    Private Declare Ansi Function GetWindowDC Lib "user32.dll" (ByVal hWnd As IntPtr) As IntPtr
+    Private Declare Ansi Function ReleaseDC Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal hDC As IntPtr) As Integer
+    Private Declare Ansi Function GetPixel Lib "gdi32.dll" (ByVal hdc As IntPtr, ByVal nXPos As Integer, ByVal nYPos As Integer) As UInteger
+
+    ''' <summary>
+    ''' The simulator's main window, found by its title; IntPtr.Zero until it is found.
+    ''' </summary>
+    Public hwndFSX As IntPtr
+    Public WindowBarHeight As Integer
+    Public ChildWindowFound As Boolean
+    ''' <summary>
+    ''' Screens 0 to 3 from left to right; slot 4 is WhatScreens' swap temporary.
+    ''' </summary>
+    Public DisplayScr(4) As Screen
 
     ''' <summary>
     ''' SimConnect posts WM_USER_SIMCONNECT (&amp;H402, WM_USER + 2) to this window when data is
@@ -383,7 +441,7 @@ Partial Public Class frmMain
                 fsx_simconnect.SubscribeToSystemEvent(EVENT_ID.SYSTEM_FILE, "FlightLoaded")
 
                 ' first setting basic group status then setting its priority
-                fsx_simconnect.SetInputGroupState(InputGroupID.NotifiedGroup, SIMCONNECT_STATE.OFF)
+                fsx_simconnect.SetInputGroupState(InputGroupID.NotifiedGroup, SIMCONNECT_STATE.SIMCONNECT_STATE_OFF)
                 ' 4000000000 is SimConnect's lowest group priority, so this client gets these
                 ' events after higher-priority clients.
                 fsx_simconnect.SetNotificationGroupPriority(InputGroupID.NotifiedGroup, 4000000000UI)
@@ -400,6 +458,85 @@ Partial Public Class frmMain
         End If
     End Sub
 
+    Private Sub simconnect_OnRecvOpen(ByVal sender As SimConnect, ByVal data As SIMCONNECT_RECV_OPEN)
+        ConnectSimconnect.Text = "Simconnect Connected"
+        ConnectSimconnect.BackColor = Color.LightGreen
+        lblClick.BackColor = Color.LightGreen
+    End Sub
+
+    Private Sub simconnect_OnRecvQuit(ByVal sender As SimConnect, ByVal data As SIMCONNECT_RECV)
+        fsx_simconnect.Dispose()
+        fsx_simconnect = Nothing
+        ConnectSimconnect.Text = "Simconnect Disconnected"
+        ConnectSimconnect.BackColor = Color.Tomato
+        lblClick.BackColor = Color.Tomato
+    End Sub
+
+    Private Sub simconnect_OnRecvException(ByVal sender As SimConnect, ByVal data As SIMCONNECT_RECV_EXCEPTION)
+        ConnectSimconnect.Text = "Simconnect Exception " & data.dwException
+    End Sub
+
+    ''' <summary>
+    ''' The menu events, and in 3D the camera and zoom events of the notified group: a change made in
+    ''' one eye view is applied to both, once. The program's own events that come back while
+    ''' ViewChangeInProgress or ZoomingInProgress is set start nothing.
+    ''' </summary>
+    Private Sub simconnect_OnRecvEvent(ByVal sender As SimConnect, ByVal data As SIMCONNECT_RECV_EVENT)
+        Select Case data.uEventID
+            Case EVENT_ID.Menu_SubSTART
+                SaveForPatch("StartCapture")
+            Case EVENT_ID.Menu_SubSTOP
+                StopCapture()
+            Case EVENT_ID.Menu_SubSHOW
+                Me.WindowState = FormWindowState.Normal
+                Me.Activate()
+            Case EVENT_ID.Menu_SubLINKINGOFF
+                LinkOff()
+            Case EVENT_ID.Menu_SubLINKINGON
+                SafeLink()
+            Case EVENT_ID.Menu_SubSELECTRIGHT
+                SelectRight()
+            Case EVENT_ID.Menu_SubSELECTLEFT
+                SelectLeft()
+            Case EVENT_ID.Menu_SubZOOMRIGHTIN, EVENT_ID.Menu_SubZOOMRIGHTOUT
+                ZoomingInProgress = True
+                SelectRight()
+                SimCon(If(data.uEventID = EVENT_ID.Menu_SubZOOMRIGHTIN, EVENT_ID.EVENT_ZoomIn, EVENT_ID.EVENT_ZoomOut), True)
+                tmrZoomReset.Enabled = True
+            Case EVENT_ID.Menu_SubRESETCURRENT
+                SimCon(EVENT_ID.EVENT_EyePointReset, False)
+                SimCon(EVENT_ID.EVENT_PanReset, False)
+            Case EVENT_ID.Menu_SubQUICKVCRESET
+                SimCon(EVENT_ID.EVENT_ViewReset, False)
+            Case EVENT_ID.SYSTEM_SIMSTART
+                If On3D And Not chkOverrideACDetection.Checked Then SaveForPatch("ReadAC")
+            Case EVENT_ID.Cam_3DVC, EVENT_ID.Cam_3DSpot, EVENT_ID.Cam_3DLockedSpot, EVENT_ID.Cam_3DTower
+                If On3D And Not ViewChangeInProgress Then
+                    ViewChangeInProgress = True
+                    SafeView(CType(data.uEventID, EVENT_ID))
+                    tmrViewReset.Enabled = True
+                End If
+            Case EVENT_ID.EVENT_ZoomIn, EVENT_ID.EVENT_ZoomOut
+                If On3D And Not ZoomingInProgress Then
+                    If data.uEventID = EVENT_ID.EVENT_ZoomIn Then SafeZoomIn() Else SafeZoomOut()
+                    ' SafeZoomIn and SafeZoomOut clear the flag as they end; it stays set until
+                    ' tmrZoomReset fires, so their own zoom events coming back start nothing.
+                    ZoomingInProgress = True
+                    tmrZoomReset.Enabled = True
+                End If
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' FlightLoaded: in 3D the simulator goes full screen (Alt+Enter), except in the windowed top and
+    ''' bottom format or when "Don't Auto Full Screen" is checked.
+    ''' </summary>
+    Private Sub simconnect_OnRecvLoad(ByVal sender As SimConnect, ByVal data As SIMCONNECT_RECV_EVENT_FILENAME)
+        If On3D And Not chkOverrideAltEnter.Checked And Mode3D <> 1 Then
+            AppActivate("Microsoft Flight Simulator X")
+            SendKeys.SendWait("%{ENTER}")
+        End If
+    End Sub
 #End Region
 
 #End Region

@@ -503,6 +503,96 @@ Partial Public Class frmMain
         End Select
     End Sub
 
+    ''' <summary>
+    ''' Sizes the camera arrays and reads 3DCamera_Defaults.CFG into Cam_Default and
+    ''' 3DCamera_User.CFG into Cam_User, the defaults while there is no user file. Each block starts
+    ''' with its Title line; Translation keeps its first component only, as ValFromStr reads it.
+    ''' </summary>
+    Public Sub ReadCameras()
+        Dim CamFiles() As String = {RunPath & "\3DCamera_Defaults.CFG", RunPath & "\3DCamera_User.CFG"}
+        Dim f, i, Pos As Integer, TxtLine, TxtValue As String
+
+        ReDim Cam_Default(4), Cam_User(4), Cam_This(4), Cam_This_Left(4), Cam_Current(4), Cam_Build(4)
+        ' Room for the per-aircraft entries that ReadACcfg and cmdSaveUserOffsets append.
+        ReDim ACView(999)
+        If Not File.Exists(CamFiles(1)) Then CamFiles(1) = CamFiles(0)
+
+        For f = 0 To 1
+            Dim Cams(4) As CameraDef
+            i = 0
+            Using sr As New StreamReader(CamFiles(f))
+                Do Until sr.EndOfStream
+                    TxtLine = sr.ReadLine
+                    Pos = InStr(TxtLine, "=")
+                    If Pos > 0 Then
+                        TxtValue = TxtLine.Substring(Pos)
+                        Select Case UCase(TxtLine.Substring(0, Pos - 1))
+                            Case "TITLE"
+                                i += 1
+                                Cams(i).Title = TxtValue
+                            Case "GUID"
+                                Cams(i).Guid = TxtValue
+                            Case "ZOOM"
+                                Cams(i).Zoom = Val(TxtValue)
+                            Case "TRANSLATION"
+                                Cams(i).Translation = ValFromStr(TxtValue)
+                            Case "ROTATION"
+                                Cams(i).Rotation = TxtValue
+                            Case "CHASEDIRECTION"
+                                Cams(i).ChaseDirection = Val(TxtValue)
+                            Case "CHASEDISTANCE"
+                                Cams(i).ChaseDistance = Val(TxtValue)
+                            Case "CHASEALTITUDE"
+                                Cams(i).ChaseAltitude = Val(TxtValue)
+                        End Select
+                    End If
+                Loop
+            End Using
+            If f = 0 Then Cam_Default = Cams Else Cam_User = Cams
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Rows 0 to 3 are cameras 1 to 4. Each value has a read-only column with the stored value
+    ''' (Cam_Default or Cam_User, as the options say) and an editable one with the value to save;
+    ''' column 9 is "Save To", cycled by camsGrid_CellDoubleClick.
+    ''' </summary>
+    Public Sub SetUpGrid()
+        Dim i As Integer, Cams() As CameraDef
+
+        If camsGrid.ColumnCount = 0 Then
+            For Each Heading As String In {"Camera", "Zoom", "Zoom To Save", "Translation", "Translation To Save", "Chase Direction", "Direction To Save", "Chase Altitude", "Altitude To Save", "Save To"}
+                camsGrid.Columns.Add(Heading, Heading)
+            Next
+            camsGrid.Columns(0).ReadOnly = True
+            For i = 1 To 7 Step 2
+                camsGrid.Columns(i).ReadOnly = True
+            Next
+            camsGrid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+        End If
+
+        If optShowDefault.Checked Then Cams = Cam_Default Else Cams = Cam_User
+        camsGrid.Rows.Clear()
+        For i = 1 To 4
+            camsGrid.Rows.Add(Cams(i).Title, Cams(i).Zoom, Cams(i).Zoom, Cams(i).Translation, Cams(i).Translation, Cams(i).ChaseDirection, Cams(i).ChaseDirection, Cams(i).ChaseAltitude, Cams(i).ChaseAltitude, "")
+        Next
+        GridReady = True
+    End Sub
+
+    ''' <summary>
+    ''' Runs after "Read Current Offsets" has saved the flight: the right eye's values read back from
+    ''' Current3D.FLT go into the columns to save. ReadCamSP shows the aircraft's name.
+    ''' </summary>
+    Public Sub CalSetPoints()
+        Dim i As Integer
+        ReadCamSP()
+        For i = 1 To 4
+            camsGrid.Rows(i - 1).Cells(2).Value = Cam_This(i).Zoom
+            camsGrid.Rows(i - 1).Cells(4).Value = Cam_This(i).Translation
+            camsGrid.Rows(i - 1).Cells(6).Value = Cam_This(i).ChaseDirection
+            camsGrid.Rows(i - 1).Cells(8).Value = Cam_This(i).ChaseAltitude
+        Next
+    End Sub
     Private Sub cmdView_3DVC_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdView_3DVC.CheckedChanged
         ' CheckedChanged also fires for the button being cleared, so only the newly checked one
         ' switches the view. Codes 9 down to 6 mark the 3D VC, spot, locked spot and tower views.

@@ -6,6 +6,8 @@ Partial Public Class frmMain
 
     Public On3D As Boolean
 
+    Public SettingUp As Boolean
+
     Public ViewChangeInProgress As Boolean
 
     ''' <summary>
@@ -31,12 +33,16 @@ Partial Public Class frmMain
                 SimCon(EVENT_ID.Menu_SubSELECTLEFT, False)
             Case 7
                 ' The right side is selected before each zoom, so zooming always acts on that
-                ' side.
-                SelectRight()
-                SimCon(EVENT_ID.EVENT_ZoomOut, True)
-            Case 8
+                ' side. ZoomingInProgress keeps the zoom coming back from starting SafeZoomIn.
+                ZoomingInProgress = True
                 SelectRight()
                 SimCon(EVENT_ID.EVENT_ZoomIn, True)
+                tmrZoomReset.Enabled = True
+            Case 8
+                ZoomingInProgress = True
+                SelectRight()
+                SimCon(EVENT_ID.EVENT_ZoomOut, True)
+                tmrZoomReset.Enabled = True
             Case 9
                 SimCon(EVENT_ID.Menu_SubRESETCURRENT, False)
             Case 10
@@ -49,7 +55,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub cmdResume_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdResume_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResume.Click
 
         On3D = True
 

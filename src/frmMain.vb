@@ -1,6 +1,10 @@
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
     Friend WithEvents lstMenu As System.Windows.Forms.ListBox
     Friend WithEvents optTBFull As System.Windows.Forms.RadioButton
@@ -61,6 +65,19 @@ Partial Public Class frmMain
         End Try
     End Sub
 
+    ''' <summary>
+    ''' One-shot, like the program's other timers: fsxfov3.exe has had time to apply the settings.
+    ''' </summary>
+    Private Sub tmrCloseFSXFOV3_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrCloseFSXFOV3.Tick
+        tmrCloseFSXFOV3.Enabled = False
+        DoCloseFSXFOV3()
+    End Sub
+
+    Public Sub DoCloseFSXFOV3()
+        For Each FOVTool As Process In Process.GetProcessesByName("fsxfov3")
+            FOVTool.Kill()
+        Next
+    End Sub
     Public Sub StartCapture()
         Dim i As Integer
         Dim Nhigh As String
@@ -283,7 +300,7 @@ Partial Public Class frmMain
         Next
     End Sub
 
-    Private Sub frmMain_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub frmMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         Try
 
@@ -310,7 +327,7 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Sub frmMain_Load(sender As Object, e As EventArgs)
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.WindowState = FormWindowState.Minimized
         SettingUp = True
         RunPath = Application.StartupPath
