@@ -512,7 +512,7 @@ Partial Public Class frmMain
         Dim CamFiles() As String = {RunPath & "\3DCamera_Defaults.CFG", RunPath & "\3DCamera_User.CFG"}
         Dim f, i, Pos As Integer, TxtLine, TxtValue As String
 
-        ReDim Cam_Default(4), Cam_User(4), Cam_This(4), Cam_This_Left(4), Cam_Current(4), Cam_Build(4)
+        ReDim Cam_This(4), Cam_This_Left(4), Cam_Current(4)
         ' Room for the per-aircraft entries that ReadACcfg and cmdSaveUserOffsets append.
         ReDim ACView(999)
         If Not File.Exists(CamFiles(1)) Then CamFiles(1) = CamFiles(0)
@@ -550,6 +550,8 @@ Partial Public Class frmMain
             End Using
             If f = 0 Then Cam_Default = Cams Else Cam_User = Cams
         Next
+        ' cmdSaveUserOffsets builds on the user cameras, so their Guids and chase distances stay.
+        Cam_Build = Cam_User.Clone()
     End Sub
 
     ''' <summary>

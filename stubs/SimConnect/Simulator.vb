@@ -283,9 +283,10 @@ Namespace Microsoft.FlightSimulator.SimConnect
             End If
         End Sub
 
-        ''' <summary>A click activates the highest-numbered view under the pointer.</summary>
+        ''' <summary>A click gives the simulator the keyboard and activates the highest-numbered view under the pointer.</summary>
         Private Sub View_MouseDown(sender As Object, e As MouseEventArgs) Handles View.MouseDown
             Dim w, hit As Integer
+            Focus()
             For Each w In Windows()
                 If ViewRect(w).Contains(e.Location) Then hit = w
             Next
@@ -387,6 +388,8 @@ Namespace Microsoft.FlightSimulator.SimConnect
             Dim file As String = FltPath(fileName)
             If Not System.IO.File.Exists(file) Then Exit Sub
             Lines = New List(Of String)(System.IO.File.ReadAllLines(file, System.Text.Encoding.Default))
+            ' The loaded flight's views start unlinked.
+            IsLinked = False
             View.Refresh()
             Dim c As SimConnect, id As UInteger
             For Each c In Connections.ToArray()

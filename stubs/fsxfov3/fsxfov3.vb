@@ -5,7 +5,9 @@ Module FSXFOV3
 
     Sub Main()
         Dim Pos As Integer, Key As String
-        For Each IniLine As String In IO.File.ReadAllLines(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "fsxFOV.ini"))
+        ' The program starts the tool by a path with backslashes, which Mono keeps in the file name.
+        Dim Folder As String = IO.Path.GetDirectoryName(Reflection.Assembly.GetEntryAssembly().Location.Replace("\", "/"))
+        For Each IniLine As String In IO.File.ReadAllLines(IO.Path.Combine(Folder, "fsxFOV.ini"))
             Pos = InStr(IniLine, "=")
             If Pos > 0 Then
                 Key = Trim(IniLine.Substring(0, Pos - 1))

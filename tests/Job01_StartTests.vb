@@ -1,0 +1,90 @@
+Imports System.IO
+
+''' <summary>Job 1, the start, and job 14, the setup tab saved to FSXNative3D.CFG.</summary>
+Public Class Job01_StartTests
+    Inherits ProgramTest
+
+    <Fact>
+    Public Sub StartAppliesPreferencesListsScreensConnectsAndFillsTheMenuList()
+        WriteFile("FSXNative3D.CFG", "3DFormat=1" & vbCrLf & "3DScreen=0" & vbCrLf & "SelectByClick=1" & vbCrLf & "DelayFactor=150" & vbCrLf & "HeadTracking=0" & vbCrLf & "BorderThreshold=40" & vbCrLf & "Previous3DView=" & vbCrLf)
+        Start()
+        Ui(Sub()
+               Assert.True(Program.optTBWin.Checked)
+               Assert.True(Program.optSelectByClick.Checked)
+               Assert.Equal(150, Program.ScrollDelay.Value)
+               Assert.Equal(40, Program.BorderThreshold)
+               Assert.True(Program.opt3DScn0.Checked)
+               Dim Scn As Rectangle = Screen.AllScreens(0).Bounds
+               Assert.Equal(Scn.Width & vbCrLf & "x" & vbCrLf & Scn.Height, Program.Screen0.Text)
+               Assert.Equal("Screen & Misc Setup", Program.tabMain.SelectedTab.Text)
+               Assert.Equal(Color.LightGreen, Program.ConnectSimconnect.BackColor)
+               Assert.Equal(Sim().MenuItems, Program.lstMenu.Items.Cast(Of String).ToArray())
+               Assert.Equal(11, Program.lstMenu.Items.Count)
+               Assert.Equal("Virtual Cockpit", Program.camsGrid.Rows(0).Cells(0).Value)
+           End Sub)
+        Assert.Equal(FileText("Standard_FSXFOV.ini"), FileText("fsxFOV.ini"))
+    End Sub
+
+    <Fact>
+    Public Sub OutOfRangeDelayAndThresholdFallBack()
+        WriteFile("FSXNative3D.CFG", "3DFormat=0" & vbCrLf & "3DScreen=0" & vbCrLf & "SelectByClick=0" & vbCrLf & "DelayFactor=999" & vbCrLf & "HeadTracking=1" & vbCrLf & "BorderThreshold=5" & vbCrLf & "Previous3DView=" & vbCrLf)
+        Start()
+        Ui(Sub()
+               Assert.Equal(100, Program.DelayFactor)
+               Assert.Equal(30, Program.BorderThreshold)
+               Assert.Equal(CheckState.Checked, Program.chkUsingHeadTracking.CheckState)
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MissingFOVToolIsReported()
+        Dim Tool As String = Path.Combine(RunPath, "fsxfov3.exe")
+        File.Move(Tool, Tool & ".away")
+        Try
+            UiBegin(Sub()
+                        Program = New frmMain()
+                        Program.Show()
+                    End Sub)
+            AnswerBox("Missing FSXFOV3.exe", "Cancel")
+            Assert.True(WaitUntil(Function() Program.ConnectSimconnect.Text = "Simconnect Connected"))
+        Finally
+            File.Move(Tool & ".away", Tool)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SetupChangesAreSavedAndRestoredAtTheNextStart()
+        Start()
+        Ui(Sub()
+               Program.optTBFull.Checked = True
+               Program.chkUsingHeadTracking.Checked = True
+           End Sub)
+        ' Head tracking selects views by Ctrl+Tab; selecting by click clears head tracking.
+        Ui(Sub() Assert.True(Program.optSelectByCtrlTab.Checked))
+        Ui(Sub() Program.optSelectByClick.Checked = True)
+        Ui(Sub() Assert.False(Program.chkUsingHeadTracking.Checked))
+        Ui(Sub() Program.chkUsingHeadTracking.Checked = True)
+        Assert.StartsWith("3DFormat=2" & vbLf & "3DScreen=0" & vbLf & "SelectByClick=0", FileText("FSXNative3D.CFG").Replace(vbCr, ""))
+        CloseProgram(Program)
+
+        Start()
+        Ui(Sub()
+               Assert.True(Program.optTBFull.Checked)
+               Assert.True(Program.optSelectByCtrlTab.Checked)
+               Assert.Equal(CheckState.Checked, Program.chkUsingHeadTracking.CheckState)
+               ' btn3D stands over the chosen 3D screen.
+               Assert.Equal(Program.Screen0.Left - 7, Program.btn3D.Left)
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DelayFactorIsSavedOnceScrollingPauses()
+        Start()
+        Ui(Sub()
+               Program.ScrollDelay.Value = 200
+               GetType(ScrollBar).GetMethod("OnScroll", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Program.ScrollDelay, {New ScrollEventArgs(ScrollEventType.EndScroll, 200)})
+           End Sub)
+        Ui(Sub() Assert.Equal("200%", Program.lblDelayFactor.Text))
+        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "FSXNative3D.CFG")) AndAlso FileText("FSXNative3D.CFG").Contains("DelayFactor=200"), 10))
+    End Sub
+End Class

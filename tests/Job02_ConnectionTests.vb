@@ -1,0 +1,18 @@
+''' <summary>Job 2: connecting and disconnecting by clicking the status label.</summary>
+Public Class Job02_ConnectionTests
+    Inherits ProgramTest
+
+    <Fact>
+    Public Sub ClickingTheLabelDisconnectsAndConnectsAgain()
+        Start()
+        Raise(Program.ConnectSimconnect, "OnClick")
+        Ui(Sub()
+               Assert.Equal("Simconnect Disconnected", Program.ConnectSimconnect.Text)
+               Assert.Equal(Color.Tomato, Program.ConnectSimconnect.BackColor)
+               Assert.Empty(Sim().MenuItems)
+           End Sub)
+        Raise(Program.ConnectSimconnect, "OnClick")
+        Assert.True(WaitUntil(Function() Program.ConnectSimconnect.Text = "Simconnect Connected"))
+        Ui(Sub() Assert.Equal(Program.lstMenu.Items.Cast(Of String).Distinct(), Sim().MenuItems))
+    End Sub
+End Class
