@@ -423,6 +423,8 @@ Partial Public Class frmMain
 
                 ' The list repeats the in-sim submenu labels in the same order. Change both lists
                 ' together.
+                ' A reconnect fills the list anew rather than adding the items twice.
+                lstMenu.Items.Clear()
                 lstMenu.Items.Add("Start 3D")
                 lstMenu.Items.Add("Stop 3D")
                 lstMenu.Items.Add("Show 3D Window")

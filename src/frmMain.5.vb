@@ -33,7 +33,8 @@ Partial Public Class frmMain
                 SimCon(EVENT_ID.Menu_SubSELECTLEFT, False)
             Case 7
                 ' The right side is selected before each zoom, so zooming always acts on that
-                ' side. ZoomingInProgress keeps the zoom coming back from starting SafeZoomIn.
+                ' side.
+                ' ZoomingInProgress keeps the zoom that comes back from starting SafeZoomIn.
                 ZoomingInProgress = True
                 SelectRight()
                 SimCon(EVENT_ID.EVENT_ZoomIn, True)

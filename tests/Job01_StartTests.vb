@@ -41,12 +41,7 @@ Public Class Job01_StartTests
         Dim Tool As String = Path.Combine(RunPath, "fsxfov3.exe")
         File.Move(Tool, Tool & ".away")
         Try
-            UiBegin(Sub()
-                        Program = New frmMain()
-                        Program.Show()
-                    End Sub)
-            AnswerBox("Missing FSXFOV3.exe", "Cancel")
-            Assert.True(WaitUntil(Function() Program.ConnectSimconnect.Text = "Simconnect Connected"))
+            StartBehindABox("Missing FSXFOV3.exe", "Cancel")
         Finally
             File.Move(Tool & ".away", Tool)
         End Try

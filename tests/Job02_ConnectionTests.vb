@@ -13,6 +13,6 @@ Public Class Job02_ConnectionTests
            End Sub)
         Raise(Program.ConnectSimconnect, "OnClick")
         Assert.True(WaitUntil(Function() Program.ConnectSimconnect.Text = "Simconnect Connected"))
-        Ui(Sub() Assert.Equal(Program.lstMenu.Items.Cast(Of String).Distinct(), Sim().MenuItems))
+        Ui(Sub() Assert.Equal(Program.lstMenu.Items.Cast(Of String), Sim().MenuItems))
     End Sub
 End Class

@@ -76,12 +76,7 @@ Public Class Job13_CalibrationTests
     <Fact>
     Public Sub MalformedAircraftLineIsReportedAndSkipped()
         WriteFile("Aircraft3D.CFG", "Mooney Bravo,Spot" & vbCrLf & "Mooney Bravo,Spot,{BCA3FDD1-FB83-4BBA-8407-4922A7F0D00C},0.5,0,,2,20,4" & vbCrLf)
-        UiBegin(Sub()
-                    Program = New frmMain()
-                    Program.Show()
-                End Sub)
-        AnswerBox("", "OK")
-        Assert.True(WaitUntil(Function() Program.ConnectSimconnect.Text = "Simconnect Connected"))
+        StartBehindABox("", "OK")
         Ui(Sub()
                Assert.Equal(1, Program.ACDefCount)
                Assert.Equal(4.0F, Program.ACView(0).ChaseAltitude)

@@ -84,10 +84,15 @@ Public Module TheProgram
 
     Private Declare Sub mouse_event Lib "libuser32.so" (ByVal dwFlags As Integer, ByVal dx As Integer, ByVal dy As Integer, ByVal cButtons As Integer, ByVal dwExtraInfo As Integer)
 
-    ''' <summary>A click into the simulator, which gives it the keyboard, as a person does.</summary>
+    ''' <summary>
+    ''' A click into a part of the simulator that the program's window does not cover, which gives
+    ''' the simulator the keyboard, as a person does.
+    ''' </summary>
     Public Sub ClickSimulator()
         Ui(Sub()
-               Cursor.Position = Sim().PointToScreen(New Point(Sim().ClientSize.Width \ 2, Sim().ClientSize.Height \ 2))
+               Dim Client As Rectangle = Sim().RectangleToScreen(Sim().ClientRectangle)
+               Dim Covered As Rectangle() = Application.OpenForms.OfType(Of frmMain).Select(Function(f) f.Bounds).ToArray()
+               Cursor.Position = {New Point(Client.Right - 20, Client.Bottom - 20), New Point(Client.Left + 20, Client.Bottom - 20), New Point(Client.Right - 20, Client.Top + 40)}.First(Function(p) Not Covered.Any(Function(r) r.Contains(p)))
                mouse_event(&H2 Or &H4, 0, 0, 0, 0)
            End Sub)
         Assert.True(WaitUntil(Function() Sim().ContainsFocus), "the simulator has no keyboard")
@@ -193,6 +198,16 @@ Public MustInherit Class ProgramTest
                End Sub)
             Assert.True(WaitUntil(Function() Not Sim().FullScreen))
         End If
+    End Sub
+
+    ''' <summary>Starts the program when its start shows a message box, and answers the box.</summary>
+    Protected Sub StartBehindABox(Title As String, Answer As String)
+        UiBegin(Sub()
+                    Program = New frmMain()
+                    Program.Show()
+                End Sub)
+        AnswerBox(Title, Answer)
+        Assert.True(WaitUntil(Function() Program.ConnectSimconnect.Text = "Simconnect Connected"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
