@@ -180,6 +180,7 @@ Partial Public Class frmMain
             Thread.Sleep(10)
         Loop
     End Sub
+
     Public Sub SelectLeft()
         ' Call the Windows API mouse_event() to simulate the mouse left click
         Dim MOUSEEVENTF_LEFTDOWNUP As Integer = &H2 Or &H4
@@ -539,6 +540,7 @@ Partial Public Class frmMain
             SendKeys.SendWait("%{ENTER}")
         End If
     End Sub
+
 #End Region
 
 #End Region

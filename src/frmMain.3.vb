@@ -595,6 +595,7 @@ Partial Public Class frmMain
             camsGrid.Rows(i - 1).Cells(8).Value = Cam_This(i).ChaseAltitude
         Next
     End Sub
+
     Private Sub cmdView_3DVC_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdView_3DVC.CheckedChanged
         ' CheckedChanged also fires for the button being cleared, so only the newly checked one
         ' switches the view. Codes 9 down to 6 mark the 3D VC, spot, locked spot and tower views.

@@ -78,6 +78,7 @@ Partial Public Class frmMain
             FOVTool.Kill()
         Next
     End Sub
+
     Public Sub StartCapture()
         Dim i As Integer
         Dim Nhigh As String
