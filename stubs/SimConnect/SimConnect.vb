@@ -73,7 +73,6 @@ Namespace Microsoft.FlightSimulator.SimConnect
         Friend SystemEvents As New Dictionary(Of String, UInteger)(StringComparer.OrdinalIgnoreCase)
         Friend Menus As New List(Of MenuEntry)
 
-        Private Name As String
         Private Window As IntPtr
         Private UserMessage As UInteger
         Private EventHandle As System.Threading.WaitHandle
@@ -94,7 +93,6 @@ Namespace Microsoft.FlightSimulator.SimConnect
             If sim Is Nothing Then
                 Throw New COMException("The simulator is not running.", &H80004005)
             End If
-            Name = szName
             Window = hWnd
             UserMessage = UserEventWin32
             EventHandle = hEventHandle
