@@ -32,18 +32,11 @@ Partial Public Class frmMain
             Case 6
                 SimCon(EVENT_ID.Menu_SubSELECTLEFT, False)
             Case 7
-                ' The right side is selected before each zoom, so zooming always acts on that
-                ' side.
-                ' ZoomingInProgress keeps the zoom that comes back from starting SafeZoomIn.
-                ZoomingInProgress = True
-                SelectRight()
-                SimCon(EVENT_ID.EVENT_ZoomIn, True)
-                tmrZoomReset.Enabled = True
+                ' simconnect_OnRecvEvent selects the right side and zooms it once the double-click
+                ' has ended; a click made here would go back to the list.
+                SimCon(EVENT_ID.Menu_SubZOOMRIGHTIN, False)
             Case 8
-                ZoomingInProgress = True
-                SelectRight()
-                SimCon(EVENT_ID.EVENT_ZoomOut, True)
-                tmrZoomReset.Enabled = True
+                SimCon(EVENT_ID.Menu_SubZOOMRIGHTOUT, False)
             Case 9
                 SimCon(EVENT_ID.Menu_SubRESETCURRENT, False)
             Case 10

@@ -116,10 +116,34 @@ Public Module TheProgram
         Ui(Sub() GetType(Control).GetMethod(OnEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Target, {EventArgs.Empty}))
     End Sub
 
+    ''' <summary>
+    ''' Clicks the mouse Clicks times in the middle of the part Area of Target (in its client
+    ''' coordinates), as a person does: the program's window shown and Target's tab open, after the
+    ''' program has ended what it was doing (the clicks and keys of a command go on for a while after
+    ''' the simulator shows its effect).
+    ''' </summary>
+    Public Sub ClickOn(Program As frmMain, Target As Control, Area As Func(Of Rectangle), Optional Clicks As Integer = 1)
+        Pause(1.5)
+        Ui(Sub()
+               Program.WindowState = FormWindowState.Normal
+               Program.Activate()
+               Program.tabMain.SelectedTab = Program.tabMain.TabPages.Cast(Of TabPage).First(Function(t) t.Contains(Target))
+           End Sub)
+        Assert.True(WaitUntil(Function() Program.ContainsFocus), "the program's window is not shown")
+        ' The window manager raises it.
+        Pause(0.5)
+        Ui(Sub()
+               Dim Part As Rectangle = Area()
+               Cursor.Position = Target.PointToScreen(New Point(Part.Left + Part.Width \ 2, Part.Top + Part.Height \ 2))
+               For i As Integer = 1 To Clicks
+                   mouse_event(&H2 Or &H4, 0, 0, 0, 0)
+               Next
+           End Sub)
+    End Sub
+
     ''' <summary>Double-clicks item Index of the program's menu list.</summary>
     Public Sub ListCommand(Program As frmMain, Index As Integer)
-        Ui(Sub() Program.lstMenu.SelectedIndex = Index)
-        Raise(Program.lstMenu, "OnDoubleClick")
+        ClickOn(Program, Program.lstMenu, Function() Program.lstMenu.GetItemRectangle(Index), 2)
     End Sub
 
     ''' <summary>Waits for the message box with the title Title and answers it with the button Answer.</summary>
