@@ -557,7 +557,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Rows 0 to 3 are cameras 1 to 4. Each value has a read-only column with the stored value
     ''' (Cam_Default or Cam_User, as the options say) and an editable one with the value to save;
-    ''' column 9 is "Save To", cycled by camsGrid_CellDoubleClick.
+    ''' column 9 is "Save To", read-only and cycled by camsGrid_CellDoubleClick.
     ''' </summary>
     Public Sub SetUpGrid()
         Dim i As Integer, Cams() As CameraDef
@@ -570,6 +570,7 @@ Partial Public Class frmMain
             For i = 1 To 7 Step 2
                 camsGrid.Columns(i).ReadOnly = True
             Next
+            camsGrid.Columns(9).ReadOnly = True
             camsGrid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         End If
 

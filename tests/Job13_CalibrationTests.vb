@@ -39,28 +39,39 @@ Public Class Job13_CalibrationTests
     Public Sub FlaggedOffsetsAreSavedAndUsedByTheNextStart()
         Start()
         Start3D(Program)
-        Ui(Sub() Program.tabMain.SelectedTab = Program.TabPage3)
-        ' Double-clicks cycle "Save To": blank, User, Aircraft, blank.
+        SimMenu("Add-ons", "Zoom R View In")
+        Assert.True(WaitUntil(Function() Sim().ZoomOf(3) = 0.875F))
+        ClickOn(Program, Program.cmdReadOffsets, Function() Program.cmdReadOffsets.ClientRectangle)
+        Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(2).Value = 0.875F))
+        ' Double-clicks on Virtual Cockpit's "Save To" cycle it: blank, User, Aircraft, blank.
         For Each Expected As String In {"User", "Aircraft", "", "User"}
-            Ui(Sub() Program.camsGrid.CurrentCell = Program.camsGrid.Rows(0).Cells(9))
-            Ui(Sub() GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Program.camsGrid, {New DataGridViewCellEventArgs(9, 0)}))
-            Ui(Sub() Assert.Equal(Expected, Program.camsGrid.Rows(0).Cells(9).Value))
+            SaveToDoubleClick()
+            Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(9).Value = Expected, 5), "not " & Expected)
         Next
-        ' The Enter keys that the double-clicks send.
-        Pause(1)
-        Ui(Sub()
-               Program.camsGrid.Rows(0).Cells(9).Value = "User"
-               Program.camsGrid.Rows(0).Cells(2).Value = "0.8"
-               Program.camsGrid.Rows(3).Cells(9).Value = "Aircraft"
-               Program.camsGrid.Rows(3).Cells(4).Value = "3.5"
-               Program.cmdSaveUserOffsets.PerformClick()
-           End Sub)
-        Assert.Contains("Title=Virtual Cockpit" & vbLf & "Guid=" & VC & vbLf & "Zoom=0.8" & vbLf, FileText("3DCamera_User.CFG").Replace(vbCr, ""))
-        Assert.StartsWith("Mooney Bravo,Nearest Tower,{60BC0819-BD04-4AF6-8954-8FC8AA3545FF},1,3.5,", FileText("Aircraft3D.CFG"))
+        ClickOn(Program, Program.cmdSaveUserOffsets, Function() Program.cmdSaveUserOffsets.ClientRectangle)
+        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "3DCamera_User.CFG"))))
+        Assert.Contains("Title=Virtual Cockpit" & vbLf & "Guid=" & VC & vbLf & "Zoom=0.875" & vbLf, FileText("3DCamera_User.CFG").Replace(vbCr, ""))
 
+        ' Per aircraft, over the user offsets.
+        SimMenu("Add-ons", "Zoom R View In")
+        Assert.True(WaitUntil(Function() Sim().ZoomOf(3) = 1.094F))
+        ClickOn(Program, Program.cmdReadOffsets, Function() Program.cmdReadOffsets.ClientRectangle)
+        Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(2).Value = 1.094F))
+        SaveToDoubleClick()
+        SaveToDoubleClick()
+        Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(9).Value = "Aircraft", 5))
+        ClickOn(Program, Program.cmdSaveUserOffsets, Function() Program.cmdSaveUserOffsets.ClientRectangle)
+        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "Aircraft3D.CFG"))))
+        Assert.StartsWith("Mooney Bravo,Virtual Cockpit," & VC & ",1.094,0.065,", FileText("Aircraft3D.CFG"))
+
+        DeleteFiles("Current3D.FLT")
         SimMenu("Add-ons", "Start 3D")
-        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "Current3D.FLT")) AndAlso FileText("Current3D.FLT").Replace(vbCr, "").Contains("Zoom=0.8" & vbLf & "Translation=0.065")))
-        Assert.Contains("Guid={60BC0819-BD04-4AF6-8954-8FC8AA3545FF}" & vbLf & "Zoom=1" & vbLf & "Translation=3.5", FileText("Current3D.FLT").Replace(vbCr, ""))
+        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "Current3D.FLT")) AndAlso FileText("Current3D.FLT").Replace(vbCr, "").Contains("Zoom=1.094" & vbLf & "Translation=0.065")))
+    End Sub
+
+    ''' <summary>A double-click with the mouse on Virtual Cockpit's "Save To".</summary>
+    Private Sub SaveToDoubleClick()
+        ClickOn(Program, Program.camsGrid, Function() Program.camsGrid.GetCellDisplayRectangle(9, 0, False), 2)
     End Sub
 
     <Fact>
