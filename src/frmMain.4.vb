@@ -137,6 +137,7 @@ Partial Public Class frmMain
 
 
     Private Sub opt3DScn0_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles opt3DScn0.CheckedChanged
+        If opt3DScn0.Checked Then DestScn = 0
         If Not RunPath = Nothing And opt3DScn0.IsHandleCreated Then SavePref()
         ' A Left of 0 means the screen button has not been placed, so btn3D is left where it is.
         If opt3DScn0.Checked And Screen0.Left > 0 Then
@@ -145,6 +146,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub opt3DScn1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles opt3DScn1.CheckedChanged
+        If opt3DScn1.Checked Then DestScn = 1
         If Not RunPath = Nothing And opt3DScn1.IsHandleCreated Then SavePref()
         If opt3DScn1.Checked And Screen1.Left > 0 Then
             btn3D.Left = Screen1.Left - 7
@@ -152,6 +154,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub opt3DScn2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles opt3DScn2.CheckedChanged
+        If opt3DScn2.Checked Then DestScn = 2
         If Not RunPath = Nothing And opt3DScn2.IsHandleCreated Then SavePref()
         If opt3DScn2.Checked And Screen2.Left > 0 Then
             btn3D.Left = Screen2.Left - 7
@@ -159,6 +162,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub opt3DScn3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles opt3DScn3.CheckedChanged
+        If opt3DScn3.Checked Then DestScn = 3
         If Not RunPath = Nothing And opt3DScn3.IsHandleCreated Then SavePref()
         If opt3DScn3.Checked And Screen3.Left > 0 Then
             btn3D.Left = Screen3.Left - 7

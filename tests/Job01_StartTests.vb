@@ -50,6 +50,8 @@ Public Class Job01_StartTests
     <Fact>
     Public Sub SetupChangesAreSavedAndRestoredAtTheNextStart()
         Start()
+        ' The second screen's option, hidden with the test run's one screen, chosen as a click does.
+        Ui(Sub() Program.opt3DScn1.Checked = True)
         Ui(Sub()
                Program.optTBFull.Checked = True
                Program.chkUsingHeadTracking.Checked = True
@@ -59,7 +61,10 @@ Public Class Job01_StartTests
         Ui(Sub() Program.optSelectByClick.Checked = True)
         Ui(Sub() Assert.False(Program.chkUsingHeadTracking.Checked))
         Ui(Sub() Program.chkUsingHeadTracking.Checked = True)
-        Assert.StartsWith("3DFormat=2" & vbLf & "3DScreen=0" & vbLf & "SelectByClick=0", FileText("FSXNative3D.CFG").Replace(vbCr, ""))
+        Assert.StartsWith("3DFormat=2" & vbLf & "3DScreen=1" & vbLf & "SelectByClick=0", FileText("FSXNative3D.CFG").Replace(vbCr, ""))
+        ' The first screen again, with the mouse.
+        ClickOn(Program, Program.opt3DScn0, Function() Program.opt3DScn0.ClientRectangle)
+        Assert.True(WaitUntil(Function() FileText("FSXNative3D.CFG").Contains("3DScreen=0"), 5))
         CloseProgram(Program)
 
         Start()
