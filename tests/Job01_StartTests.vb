@@ -52,18 +52,16 @@ Public Class Job01_StartTests
         Start()
         ' The second screen's option, hidden with the test run's one screen, chosen as a click does.
         Ui(Sub() Program.opt3DScn1.Checked = True)
-        Ui(Sub()
-               Program.optTBFull.Checked = True
-               Program.chkUsingHeadTracking.Checked = True
-           End Sub)
+        ClickOn(Program, Program.optTBFull)
+        ClickOn(Program, Program.chkUsingHeadTracking)
         ' Head tracking selects views by Ctrl+Tab; selecting by click clears head tracking.
         Ui(Sub() Assert.True(Program.optSelectByCtrlTab.Checked))
-        Ui(Sub() Program.optSelectByClick.Checked = True)
+        ClickOn(Program, Program.optSelectByClick)
         Ui(Sub() Assert.False(Program.chkUsingHeadTracking.Checked))
-        Ui(Sub() Program.chkUsingHeadTracking.Checked = True)
+        ClickOn(Program, Program.chkUsingHeadTracking)
         Assert.StartsWith("3DFormat=2" & vbLf & "3DScreen=1" & vbLf & "SelectByClick=0", FileText("FSXNative3D.CFG").Replace(vbCr, ""))
         ' The first screen again, with the mouse.
-        ClickOn(Program, Program.opt3DScn0, Function() Program.opt3DScn0.ClientRectangle)
+        ClickOn(Program, Program.opt3DScn0)
         Assert.True(WaitUntil(Function() FileText("FSXNative3D.CFG").Contains("3DScreen=0"), 5))
         CloseProgram(Program)
 
@@ -80,11 +78,9 @@ Public Class Job01_StartTests
     <Fact>
     Public Sub DelayFactorIsSavedOnceScrollingPauses()
         Start()
-        Ui(Sub()
-               Program.ScrollDelay.Value = 200
-               GetType(ScrollBar).GetMethod("OnScroll", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Program.ScrollDelay, {New ScrollEventArgs(ScrollEventType.EndScroll, 200)})
-           End Sub)
-        Ui(Sub() Assert.Equal("200%", Program.lblDelayFactor.Text))
-        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "FSXNative3D.CFG")) AndAlso FileText("FSXNative3D.CFG").Contains("DelayFactor=200"), 10))
+        ' The scroll bar's right arrow.
+        ClickOn(Program, Program.ScrollDelay, Function() New Rectangle(Program.ScrollDelay.Width - 10, 0, 10, Program.ScrollDelay.Height))
+        Ui(Sub() Assert.Equal("101%", Program.lblDelayFactor.Text))
+        Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "FSXNative3D.CFG")) AndAlso FileText("FSXNative3D.CFG").Contains("DelayFactor=101"), 10))
     End Sub
 End Class

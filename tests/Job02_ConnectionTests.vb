@@ -5,13 +5,13 @@ Public Class Job02_ConnectionTests
     <Fact>
     Public Sub ClickingTheLabelDisconnectsAndConnectsAgain()
         Start()
-        Raise(Program.ConnectSimconnect, "OnClick")
+        ClickOn(Program, Program.ConnectSimconnect)
+        Assert.True(WaitUntil(Function() Program.ConnectSimconnect.Text = "Simconnect Disconnected"))
         Ui(Sub()
-               Assert.Equal("Simconnect Disconnected", Program.ConnectSimconnect.Text)
                Assert.Equal(Color.Tomato, Program.ConnectSimconnect.BackColor)
                Assert.Empty(Sim().MenuItems)
            End Sub)
-        Raise(Program.ConnectSimconnect, "OnClick")
+        ClickOn(Program, Program.ConnectSimconnect)
         Assert.True(WaitUntil(Function() Program.ConnectSimconnect.Text = "Simconnect Connected"))
         Ui(Sub() Assert.Equal(Program.lstMenu.Items.Cast(Of String), Sim().MenuItems))
     End Sub

@@ -51,7 +51,7 @@ Public Class Job03_Start3DTests
     Public Sub FullScreenTopAndBottomUnlessAutoFullScreenIsOff()
         WriteFile("FSXNative3D.CFG", "3DFormat=2" & vbCrLf & "3DScreen=0" & vbCrLf & "SelectByClick=0" & vbCrLf & "DelayFactor=100" & vbCrLf & "HeadTracking=0" & vbCrLf & "BorderThreshold=30" & vbCrLf & "Previous3DView=" & vbCrLf)
         Start()
-        Ui(Sub() Program.chkOverrideAltEnter.Checked = True)
+        ClickOn(Program, Program.chkOverrideAltEnter)
         Dim WasFull As Boolean = Ui(Function() Sim().FullScreen)
         Start3D(Program)
         Assert.Contains("ScreenUniCoords=0, 3072, 8192, 3072", FileText("Current3D.FLT"))

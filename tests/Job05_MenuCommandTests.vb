@@ -72,7 +72,7 @@ Public Class Job05_MenuCommandTests
         SimMenu("Add-ons", "Zero This Perspective")
         Pause(1)
         ' The right eye's offset is gone from the flight the simulator saves.
-        Raise(Program.cmdReadOffsets, "OnClick")
+        ClickOn(Program, Program.cmdReadOffsets)
         Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(4).Value = "0"))
         SimMenu("Add-ons", "Quick VC Reset")
         Assert.True(WaitUntil(Function() Sim().ZoomOf(3) = 1))

@@ -38,7 +38,7 @@ Public Class Job10_BothEyeViewsTests
         Pause(3)
         Ui(Sub() Assert.Equal(VC, Sim().CameraOf(2)))
         ' "Resume 3D Controls without Setup" turns following back on.
-        Raise(Program.cmdResume, "OnClick")
+        ClickOn(Program, Program.cmdResume)
         Ui(Sub() Sim().Press("VIEW_CAMERA_SELECT_8"))
         Assert.True(WaitUntil(Function() Sim().CameraOf(2) = Spot))
     End Sub

@@ -16,7 +16,7 @@ Public Class Job11_AutoRestartTests
     Public Sub NoRestartWhenTheBoxIsChecked()
         Start()
         Start3D(Program)
-        Ui(Sub() Program.chkOverrideACDetection.Checked = True)
+        ClickOn(Program, Program.chkOverrideACDetection)
         SimMenu("Flight", "Load Sample Flight 2")
         Pause(6)
         Ui(Sub()

@@ -12,7 +12,9 @@ Public Class Job13_CalibrationTests
                Assert.Equal(0.9F, Program.camsGrid.Rows(0).Cells(1).Value)
                Assert.True(Program.camsGrid.Columns(1).ReadOnly)
                Assert.False(Program.camsGrid.Columns(2).ReadOnly)
-               Program.optShowDefault.Checked = True
+           End Sub)
+        ClickOn(Program, Program.optShowDefault)
+        Ui(Sub()
                Assert.Equal(0.7F, Program.camsGrid.Rows(0).Cells(1).Value)
                Assert.Equal("0.065", Program.camsGrid.Rows(0).Cells(3).Value)
                Assert.Equal(3.0F, Program.camsGrid.Rows(1).Cells(7).Value)
@@ -27,7 +29,7 @@ Public Class Job13_CalibrationTests
         Pause(6)
         Dim RightZoom As Single = Ui(Function() Sim().ZoomOf(3))
         Ui(Sub() Program.txtAircraft.Text = "")
-        Raise(Program.cmdReadOffsets, "OnClick")
+        ClickOn(Program, Program.cmdReadOffsets)
         Assert.True(WaitUntil(Function() Program.txtAircraft.Text = "Mooney Bravo"))
         Ui(Sub()
                Assert.Equal(RightZoom, Program.camsGrid.Rows(0).Cells(2).Value)
@@ -41,26 +43,26 @@ Public Class Job13_CalibrationTests
         Start3D(Program)
         SimMenu("Add-ons", "Zoom R View In")
         Assert.True(WaitUntil(Function() Sim().ZoomOf(3) = 0.875F))
-        ClickOn(Program, Program.cmdReadOffsets, Function() Program.cmdReadOffsets.ClientRectangle)
+        ClickOn(Program, Program.cmdReadOffsets)
         Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(2).Value = 0.875F))
         ' Double-clicks on Virtual Cockpit's "Save To" cycle it: blank, User, Aircraft, blank.
         For Each Expected As String In {"User", "Aircraft", "", "User"}
             SaveToDoubleClick()
             Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(9).Value = Expected, 5), "not " & Expected)
         Next
-        ClickOn(Program, Program.cmdSaveUserOffsets, Function() Program.cmdSaveUserOffsets.ClientRectangle)
+        ClickOn(Program, Program.cmdSaveUserOffsets)
         Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "3DCamera_User.CFG"))))
         Assert.Contains("Title=Virtual Cockpit" & vbLf & "Guid=" & VC & vbLf & "Zoom=0.875" & vbLf, FileText("3DCamera_User.CFG").Replace(vbCr, ""))
 
         ' Per aircraft, over the user offsets.
         SimMenu("Add-ons", "Zoom R View In")
         Assert.True(WaitUntil(Function() Sim().ZoomOf(3) = 1.094F))
-        ClickOn(Program, Program.cmdReadOffsets, Function() Program.cmdReadOffsets.ClientRectangle)
+        ClickOn(Program, Program.cmdReadOffsets)
         Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(2).Value = 1.094F))
         SaveToDoubleClick()
         SaveToDoubleClick()
         Assert.True(WaitUntil(Function() Program.camsGrid.Rows(0).Cells(9).Value = "Aircraft", 5))
-        ClickOn(Program, Program.cmdSaveUserOffsets, Function() Program.cmdSaveUserOffsets.ClientRectangle)
+        ClickOn(Program, Program.cmdSaveUserOffsets)
         Assert.True(WaitUntil(Function() File.Exists(Path.Combine(RunPath, "Aircraft3D.CFG"))))
         Assert.StartsWith("Mooney Bravo,Virtual Cockpit," & VC & ",1.094,0.065,", FileText("Aircraft3D.CFG"))
 

@@ -111,34 +111,34 @@ Public Module TheProgram
            End Sub)
     End Sub
 
-    ''' <summary>A click or double-click on a control that has no PerformClick.</summary>
-    Public Sub Raise(Target As Control, OnEvent As String)
-        Ui(Sub() GetType(Control).GetMethod(OnEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Target, {EventArgs.Empty}))
-    End Sub
-
     ''' <summary>
-    ''' Clicks the mouse Clicks times in the middle of the part Area of Target (in its client
-    ''' coordinates), as a person does: the program's window shown and Target's tab open, after the
+    ''' Clicks the mouse Clicks times in the middle of Target, or of the part Area of it (in its
+    ''' client coordinates), as a person does: the program's window shown at the screen's top right,
+    ''' clear of the points where the program clicks the eye views, and Target's tab open, after the
     ''' program has ended what it was doing (the clicks and keys of a command go on for a while after
     ''' the simulator shows its effect).
     ''' </summary>
-    Public Sub ClickOn(Program As frmMain, Target As Control, Area As Func(Of Rectangle), Optional Clicks As Integer = 1)
+    Public Sub ClickOn(Program As frmMain, Target As Control, Optional Area As Func(Of Rectangle) = Nothing, Optional Clicks As Integer = 1)
         Pause(1.5)
         Ui(Sub()
                Program.WindowState = FormWindowState.Normal
+               Program.Location = New Point(Screen.PrimaryScreen.Bounds.Right - Program.Width - 10, 22)
                Program.Activate()
-               Program.tabMain.SelectedTab = Program.tabMain.TabPages.Cast(Of TabPage).First(Function(t) t.Contains(Target))
+               Dim Page As TabPage = Program.tabMain.TabPages.Cast(Of TabPage).FirstOrDefault(Function(t) t.Contains(Target))
+               If Page IsNot Nothing Then Program.tabMain.SelectedTab = Page
            End Sub)
         Assert.True(WaitUntil(Function() Program.ContainsFocus), "the program's window is not shown")
         ' The window manager raises it.
         Pause(0.5)
         Ui(Sub()
-               Dim Part As Rectangle = Area()
+               Dim Part As Rectangle = If(Area Is Nothing, Target.ClientRectangle, Area())
                Cursor.Position = Target.PointToScreen(New Point(Part.Left + Part.Width \ 2, Part.Top + Part.Height \ 2))
                For i As Integer = 1 To Clicks
-                   mouse_event(&H2 Or &H4, 0, 0, 0, 0)
+                   mouse_event(&H2 Or &H4, Cursor.Position.X, Cursor.Position.Y, 0, 0)
                Next
            End Sub)
+        ' The program takes the clicks.
+        Pause(0.5)
     End Sub
 
     ''' <summary>Double-clicks item Index of the program's menu list.</summary>
