@@ -282,7 +282,7 @@ Partial Public Class frmMain
 
                 Do
                     CurrentLine = ReadBack.ReadLine
-                Loop Until CurrentLine = "[Window.2]"
+                Loop Until CurrentLine = "[Window.2]" Or CurrentLine Is Nothing
 
                 For ii = 1 To 7
                     CurrentLine = ReadBack.ReadLine
@@ -349,10 +349,11 @@ Partial Public Class frmMain
                     ' header met in the outer loop. Padding keeps Substring(0, 8) in range.
                     thisparastr = CurrentLine + "        "
 
-                Loop Until CurrentLine = "[EFIS]" Or thisparastr.Substring(0, 8) = "[Window."
+                Loop Until CurrentLine = "[EFIS]" Or thisparastr.Substring(0, 8) = "[Window." Or CurrentLine Is Nothing
 
                 ' The left window ended at the next window header, taken to be [Window.3]. If it
-                ' ended at [EFIS] instead, Cam_This and the aircraft name are left as they were.
+                ' ended at [EFIS] or at the end of the file instead, Cam_This and the aircraft name
+                ' are left as they were.
                 If thisparastr.Substring(0, 8) = "[Window." Then
 
                     For ii = 1 To 7
@@ -646,10 +647,10 @@ Partial Public Class frmMain
         Resp = MsgBox("This will over-write your User view adjustments with the original defaults." & vbCrLf & vbCrLf & "Are you sure you want to do this?", MsgBoxStyle.YesNo, "Confirm Over-Write")
         If Resp = MsgBoxResult.Yes Then
             Try
-                ' Overwrites the user file with the defaults file. Any exception is discarded
-                ' without a message.
+                ' Overwrites the user file with the defaults file. A failure is shown.
                 File.Copy(RunPath + "\3DCamera_Defaults.CFG", RunPath + "\3DCamera_User.CFG", True)
-            Catch
+            Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
         End If
     End Sub

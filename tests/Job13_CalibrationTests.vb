@@ -38,6 +38,16 @@ Public Class Job13_CalibrationTests
     End Sub
 
     <Fact>
+    Public Sub ReadCurrentOffsetsOutside3DEnds()
+        Start()
+        Dim Shown As String = Ui(Function() Program.txtAircraft.Text)
+        ClickOn(Program, Program.cmdReadOffsets)
+        ' The saved flight has no left eye view ([Window.2]), so there is nothing to read.
+        Pause(4)
+        Ui(Sub() Assert.Equal(Shown, Program.txtAircraft.Text))
+    End Sub
+
+    <Fact>
     Public Sub FlaggedOffsetsAreSavedAndUsedByTheNextStart()
         Start()
         Start3D(Program)

@@ -34,9 +34,12 @@ Public Module TheProgram
         Ready.WaitOne()
     End Sub
 
+    ''' <summary>Runs Work on the UI thread; a program that hangs fails the test.</summary>
     Public Function Ui(Of T)(Work As Func(Of T)) As T
         If Marshal Is Nothing Then StartUiThread()
-        Return CType(Marshal.Invoke(Work), T)
+        Dim Running As IAsyncResult = Marshal.BeginInvoke(Work)
+        Assert.True(Running.AsyncWaitHandle.WaitOne(TimeSpan.FromMinutes(2)), "the program hangs")
+        Return CType(Marshal.EndInvoke(Running), T)
     End Function
 
     Public Sub Ui(Work As Action)
