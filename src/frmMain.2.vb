@@ -452,8 +452,10 @@ Partial Public Class frmMain
                 fsx_simconnect.SetInputGroupState(InputGroupID.MenuGroup, UInteger.MaxValue)
 
             Catch ex As System.Runtime.InteropServices.COMException
-                ' On failure the label and click indicator turn tomato, and fsx_simconnect stays
-                ' Nothing if the constructor threw, so a later call can retry.
+                ' On failure the label and click indicator turn tomato, and fsx_simconnect is
+                ' disposed and left Nothing, so a later call can retry.
+                If fsx_simconnect IsNot Nothing Then fsx_simconnect.Dispose()
+                fsx_simconnect = Nothing
                 ConnectSimconnect.Text = "Simconnect Disconnected"
                 ConnectSimconnect.BackColor = Color.Tomato
                 lblClick.BackColor = Color.Tomato
@@ -516,16 +518,23 @@ Partial Public Class frmMain
             Case EVENT_ID.Cam_3DVC, EVENT_ID.Cam_3DSpot, EVENT_ID.Cam_3DLockedSpot, EVENT_ID.Cam_3DTower
                 If On3D And Not ViewChangeInProgress Then
                     ViewChangeInProgress = True
-                    SafeView(CType(data.uEventID, EVENT_ID))
-                    tmrViewReset.Enabled = True
+                    Try
+                        SafeView(CType(data.uEventID, EVENT_ID))
+                    Finally
+                        tmrViewReset.Enabled = True
+                    End Try
                 End If
             Case EVENT_ID.EVENT_ZoomIn, EVENT_ID.EVENT_ZoomOut
                 If On3D And Not ZoomingInProgress Then
-                    If data.uEventID = EVENT_ID.EVENT_ZoomIn Then SafeZoomIn() Else SafeZoomOut()
-                    ' SafeZoomIn and SafeZoomOut clear the flag as they end; it stays set until
-                    ' tmrZoomReset fires, so their own zoom events coming back start nothing.
-                    ZoomingInProgress = True
-                    tmrZoomReset.Enabled = True
+                    Try
+                        If data.uEventID = EVENT_ID.EVENT_ZoomIn Then SafeZoomIn() Else SafeZoomOut()
+                    Finally
+                        ' SafeZoomIn and SafeZoomOut clear the flag as they end; it stays set until
+                        ' tmrZoomReset fires, so their own zoom events coming back start nothing.
+                        ' The timer is started also when they throw, so zooms follow again.
+                        ZoomingInProgress = True
+                        tmrZoomReset.Enabled = True
+                    End Try
                 End If
         End Select
     End Sub

@@ -23,6 +23,28 @@ Public Class Job10_BothEyeViewsTests
     End Sub
 
     <Fact>
+    Public Sub ChangesFollowAgainAfterOnesMadeWhileTheSimulatorsWindowIsGone()
+        Start()
+        Start3D(Program)
+        ' No window has the simulator's title, so the program cannot bring it forward.
+        Ui(Sub() Sim().Text = "")
+        Ui(Sub() Sim().Press("ZOOM_IN"))
+        Ui(Sub() Sim().Press("VIEW_CAMERA_SELECT_8"))
+        Assert.True(WaitUntil(Function() Errors.OfType(Of ArgumentException).Count = 2))
+        Ui(Sub()
+               Sim().Text = "Microsoft Flight Simulator X"
+               Errors.Clear()
+           End Sub)
+        Pause(5)
+        Dim LeftZoom As Single = Ui(Function() Sim().ZoomOf(2))
+        Ui(Sub() Sim().Press("ZOOM_IN"))
+        Assert.True(WaitUntil(Function() Sim().ZoomOf(2) > LeftZoom))
+        Pause(5)
+        Ui(Sub() Sim().Press("VIEW_CAMERA_SELECT_8"))
+        Assert.True(WaitUntil(Function() Sim().CameraOf(2) = Spot))
+    End Sub
+
+    <Fact>
     Public Sub NothingFollowsWhileAChangeIsInProgressOrOutside3D()
         Start()
         Start3D(Program)
