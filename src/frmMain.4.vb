@@ -204,12 +204,13 @@ Partial Public Class frmMain
     Public Sub LoadPref()
         ' Parses the file line by line in fixed order. The text after the first "=" is the value,
         ' e.g. "3DFormat=2" gives Pos = 9 and Substring(9) = "2". A missing line or "=", or a
-        ' non-numeric number, throws into the Catch. The Catch resets only DelayFactor and keeps
-        ' whatever was already applied.
+        ' non-numeric number, throws into the Catch. The Catch closes the file and resets only
+        ' DelayFactor, and keeps whatever was already applied.
         Dim TxtLine, Discard, TxtValue As String, Pos As Integer
+        Dim sr As System.IO.StreamReader = Nothing
         If System.IO.File.Exists(RunPath & "\FSXNative3D.CFG") Then
             Try
-                Dim sr As New System.IO.StreamReader(RunPath & "\FSXNative3D.CFG")
+                sr = New System.IO.StreamReader(RunPath & "\FSXNative3D.CFG")
                 TxtLine = sr.ReadLine()
                 Pos = InStr(TxtLine, "=")
                 Discard = TxtLine.Substring(0, Pos - 1)
@@ -293,6 +294,7 @@ Partial Public Class frmMain
                 sr.Close()
                 sr = Nothing
             Catch
+                If sr IsNot Nothing Then sr.Close()
                 DelayFactor = 100
             End Try
         Else
@@ -375,6 +377,7 @@ Partial Public Class frmMain
                     d = ACName
                 End If
             Catch
+                sr.Close()
             End Try
         End If
     End Sub
@@ -409,6 +412,7 @@ Partial Public Class frmMain
                     End If
                 Loop
             Catch ex As Exception
+                MyReader.Close()
                 Throw ex
             End Try
             MyReader.Close()
@@ -536,13 +540,13 @@ Partial Public Class frmMain
             Try
                 ' Reads the aircraft name on the line after "[Sim.0]", the same way as GetACName.
                 ' A different aircraft from the one in ACName calls SimCon with Menu_SubSTART.
-                Do Until TxtLine = "[Sim.0]"
+                Do Until TxtLine = "[Sim.0]" Or sr.EndOfStream
                     TxtLine = sr.ReadLine
                 Loop
                 TxtLine = sr.ReadLine
                 Discard = TxtLine.Substring(4)
                 If Not Discard = ACName Then SimCon(EVENT_ID.Menu_SubSTART, False)
-            Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
+            Catch ex As Exception
             End Try
             sr.Close()
             sr = Nothing

@@ -225,7 +225,7 @@ Partial Public Class frmMain
 
         Children = NativeMethods.GetChildWindows(hwndFSX)
 
-        For i = 0 To UBound(Children) - 1
+        For i = 0 To UBound(Children)
             Dim ClassName As String = Space(255)
             ' GetClassName returns the number of characters copied, which is used to cut off the
             ' space padding.
