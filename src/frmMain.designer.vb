@@ -867,4 +867,66 @@ Partial Class frmMain
         Me.PerformLayout()
 
     End Sub
+
+    Friend WithEvents tmrFSXLocation As System.Windows.Forms.Timer
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents scnLeft0 As System.Windows.Forms.Label
+    Friend WithEvents scnLeft3 As System.Windows.Forms.Label
+    Friend WithEvents scnLeft2 As System.Windows.Forms.Label
+    Friend WithEvents ScnLeft1 As System.Windows.Forms.Label
+    Friend WithEvents ConnectSimconnect As System.Windows.Forms.Label
+    Friend WithEvents Screen0 As System.Windows.Forms.Button
+    Friend WithEvents Screen1 As System.Windows.Forms.Button
+    Friend WithEvents Screen2 As System.Windows.Forms.Button
+    Friend WithEvents Screen3 As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents opt3DScn0 As System.Windows.Forms.RadioButton
+    Friend WithEvents opt3DScn1 As System.Windows.Forms.RadioButton
+    Friend WithEvents opt3DScn2 As System.Windows.Forms.RadioButton
+    Friend WithEvents opt3DScn3 As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents optTBWin As System.Windows.Forms.RadioButton
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents optSBS As System.Windows.Forms.RadioButton
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents btn3D As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents tabMain As System.Windows.Forms.TabControl
+    Friend WithEvents tmrCloseFSXFOV3 As System.Windows.Forms.Timer
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents tmrCheckIfLoaded As System.Windows.Forms.Timer
+    Friend WithEvents camsGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents cmdReadOffsets As System.Windows.Forms.Button
+    Friend WithEvents tmrSaveDelay As System.Windows.Forms.Timer
+    Friend WithEvents cmdRestoreDefaultOffsets As System.Windows.Forms.Button
+    Friend WithEvents cmdSaveUserOffsets As System.Windows.Forms.Button
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents cmdView_3DTower As System.Windows.Forms.RadioButton
+    Friend WithEvents cmdView_3DLockedSpot As System.Windows.Forms.RadioButton
+    Friend WithEvents cmdView_3DSpot As System.Windows.Forms.RadioButton
+    Friend WithEvents cmdView_3DVC As System.Windows.Forms.RadioButton
+    Friend WithEvents lblClick As System.Windows.Forms.Label
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents optShowUser As System.Windows.Forms.RadioButton
+    Friend WithEvents optShowDefault As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtAircraft As System.Windows.Forms.Label
+    Friend WithEvents optSelectByClick As System.Windows.Forms.RadioButton
+    Friend WithEvents optSelectByCtrlTab As System.Windows.Forms.RadioButton
+    Friend WithEvents lblCamNum As System.Windows.Forms.Label
+    Friend WithEvents lblDelayFactor As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents ScrollDelay As System.Windows.Forms.HScrollBar
+    Friend WithEvents tmrScrollChanged As System.Windows.Forms.Timer
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblBorderThreshold As System.Windows.Forms.Label
+    Friend WithEvents ScrollBorderThreshold As System.Windows.Forms.HScrollBar
+    Friend WithEvents chkUsingHeadTracking As System.Windows.Forms.CheckBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
 End Class
