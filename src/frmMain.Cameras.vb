@@ -55,8 +55,8 @@ Partial Public Class frmMain
         Dim Current3DFLT As StreamReader
         Dim FLTout1 As StringBuilder
         Dim FLTout2 As StringBuilder
+        Dim FLToutRest As StringBuilder
         Dim FLTout3 As StringBuilder
-        Dim FLTout4 As StringBuilder
         Dim thissection As String
         Dim nextbit As String
         Dim SetGuid As String
@@ -70,8 +70,8 @@ Partial Public Class frmMain
 
             FLTout1 = New StringBuilder
             FLTout2 = New StringBuilder
+            FLToutRest = New StringBuilder
             FLTout3 = New StringBuilder
-            FLTout4 = New StringBuilder
 
             GetACName()
 
@@ -115,14 +115,14 @@ Partial Public Class frmMain
                 FLTout2.Append("UndocCoords=0, 0, 0, 0").AppendLine()
                 FLTout2.Append("CurrentCamera=" & SetGuid).AppendLine()
 
-                FLTout4.Append("[Window.3]").AppendLine()
-                FLTout4.Append("Order=1").AppendLine()
-                FLTout4.Append("Active=True").AppendLine()
-                FLTout4.Append("Undocked=False").AppendLine()
-                FLTout4.Append("Maximized=False").AppendLine()
-                FLTout4.Append(UniCoordStr_Right).AppendLine()
-                FLTout4.Append("UndocCoords=0, 0, 0, 0").AppendLine()
-                FLTout4.Append("CurrentCamera=" & SetGuid).AppendLine()
+                FLTout3.Append("[Window.3]").AppendLine()
+                FLTout3.Append("Order=1").AppendLine()
+                FLTout3.Append("Active=True").AppendLine()
+                FLTout3.Append("Undocked=False").AppendLine()
+                FLTout3.Append("Maximized=False").AppendLine()
+                FLTout3.Append(UniCoordStr_Right).AppendLine()
+                FLTout3.Append("UndocCoords=0, 0, 0, 0").AppendLine()
+                FLTout3.Append("CurrentCamera=" & SetGuid).AppendLine()
 
                 Do
                     currentline = Current3DFLT.ReadLine
@@ -174,22 +174,22 @@ Partial Public Class frmMain
                         ' This blank line ends the generated section, and ReadCamSP relies on it
                         ' to stop reading that section.
                         FLTout2.AppendLine()
-                        FLTout4.Append("Guid=" & Cam_Current(CamGot).Guid).AppendLine()
-                        FLTout4.Append("Zoom=" & Cam_Current(CamGot).Zoom).AppendLine()
-                        FLTout4.Append("Translation=" & Cam_Current(CamGot).Translation).AppendLine()
+                        FLTout3.Append("Guid=" & Cam_Current(CamGot).Guid).AppendLine()
+                        FLTout3.Append("Zoom=" & Cam_Current(CamGot).Zoom).AppendLine()
+                        FLTout3.Append("Translation=" & Cam_Current(CamGot).Translation).AppendLine()
                         If Cam_Current(CamGot).Rotation <> Nothing Then
-                            FLTout4.Append("Rotation=0, 0, 0").AppendLine()
+                            FLTout3.Append("Rotation=0, 0, 0").AppendLine()
                         End If
                         If Cam_Current(CamGot).ChaseDirection <> Nothing Then
-                            FLTout4.Append("ChaseDirection=" & Cam_Current(CamGot).ChaseDirection).AppendLine()
+                            FLTout3.Append("ChaseDirection=" & Cam_Current(CamGot).ChaseDirection).AppendLine()
                         End If
                         If Cam_Current(CamGot).ChaseDistance <> Nothing Then
-                            FLTout4.Append("ChaseDistance=" & Cam_Current(CamGot).ChaseDistance).AppendLine()
+                            FLTout3.Append("ChaseDistance=" & Cam_Current(CamGot).ChaseDistance).AppendLine()
                         End If
                         If Cam_Current(CamGot).ChaseAltitude <> Nothing Then
-                            FLTout4.Append("ChaseAltitude=" & Cam_Current(CamGot).ChaseAltitude).AppendLine()
+                            FLTout3.Append("ChaseAltitude=" & Cam_Current(CamGot).ChaseAltitude).AppendLine()
                         End If
-                        FLTout4.AppendLine()
+                        FLTout3.AppendLine()
                         ' -1 routes the rest of this section's original lines to window 1 only,
                         ' because windows 2 and 3 already have their values.
                         CamGot = -1
@@ -201,11 +201,11 @@ Partial Public Class frmMain
                                 ' "[Camera.2.3]". This holds only for a single-digit window
                                 ' number.
                                 FLTout2.Append("[Camera.2" + currentline.Substring(9)).AppendLine()
-                                FLTout4.Append("[Camera.3" + currentline.Substring(9)).AppendLine()
+                                FLTout3.Append("[Camera.3" + currentline.Substring(9)).AppendLine()
                             Else
                                 FLTout1.Append(currentline).AppendLine()
                                 FLTout2.Append(currentline).AppendLine()
-                                FLTout4.Append(currentline).AppendLine()
+                                FLTout3.Append(currentline).AppendLine()
                             End If
                         Else
                             If CamGot = -1 Then
@@ -222,10 +222,10 @@ Partial Public Class frmMain
                         currentline = Current3DFLT.ReadLine
                     Loop Until currentline = "[EFIS]"
                 End If
-                FLTout3.Append(currentline).AppendLine()
+                FLToutRest.Append(currentline).AppendLine()
                 Do
                     currentline = Current3DFLT.ReadLine
-                    FLTout3.Append(currentline).AppendLine()
+                    FLToutRest.Append(currentline).AppendLine()
                     ' nextbit now holds the previous line. The line after [Sim.0] gives the
                     ' aircraft name once its first four characters are dropped.
                     If nextbit = "[Sim.0]" Then
@@ -242,8 +242,8 @@ Partial Public Class frmMain
                 Using sw As New StreamWriter(RunPath + "\Current3D.FLT", False, System.Text.Encoding.Default)
                     sw.Write(FLTout1.ToString)
                     sw.Write(FLTout2.ToString)
-                    sw.Write(FLTout4.ToString)
                     sw.Write(FLTout3.ToString)
+                    sw.Write(FLToutRest.ToString)
                 End Using
 
             Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
@@ -251,9 +251,9 @@ Partial Public Class frmMain
             End Try
 
             FLTout1 = Nothing
-            FLTout3 = Nothing
+            FLToutRest = Nothing
             FLTout2 = Nothing
-            FLTout4 = Nothing
+            FLTout3 = Nothing
 
         End If
 

@@ -19,7 +19,7 @@ Partial Public Class frmMain
     Public ACView() As CameraDef
     Public Cam_User() As CameraDef
     Public Cam_Build() As CameraDef
-    Dim d As String
+    Dim OverlaidACName As String
 
     ''' <summary>
     ''' Grid rows 0–3 map to Cam_Default(1..4). Column 9 chooses where a row's edits go: "User" goes
@@ -362,9 +362,9 @@ Partial Public Class frmMain
                 Loop Until sr.EndOfStream
                 sr.Close()
                 sr = Nothing
-                ' d holds the last aircraft whose overrides were applied, so Cam_Current is
-                ' overlaid only when the aircraft changes.
-                If Not ACName = d And ACDefCount > 0 Then
+                ' OverlaidACName holds the last aircraft whose overrides were applied, so
+                ' Cam_Current is overlaid only when the aircraft changes.
+                If Not ACName = OverlaidACName And ACDefCount > 0 Then
                     For k = 0 To ACDefCount - 1
                         If ACView(k).ACName = ACName Then
                             For i = 1 To 4
@@ -374,7 +374,7 @@ Partial Public Class frmMain
                             Next
                         End If
                     Next k
-                    d = ACName
+                    OverlaidACName = ACName
                 End If
             Catch
                 sr.Close()
@@ -536,7 +536,7 @@ Partial Public Class frmMain
     Public Sub ReadAc()
         If System.IO.File.Exists(RunPath & "\Current3D.FLT") Then
             Dim sr As New System.IO.StreamReader(RunPath & "\Current3D.FLT", System.Text.Encoding.Default)
-            Dim TxtLine As String, Discard As String
+            Dim TxtLine As String, FlightACName As String
             Try
                 ' Reads the aircraft name on the line after "[Sim.0]", the same way as GetACName.
                 ' A different aircraft from the one in ACName calls SimCon with Menu_SubSTART.
@@ -544,8 +544,8 @@ Partial Public Class frmMain
                     TxtLine = sr.ReadLine
                 Loop
                 TxtLine = sr.ReadLine
-                Discard = TxtLine.Substring(4)
-                If Not Discard = ACName Then SimCon(EVENT_ID.Menu_SubSTART, False)
+                FlightACName = TxtLine.Substring(4)
+                If Not FlightACName = ACName Then SimCon(EVENT_ID.Menu_SubSTART, False)
             Catch ex As Exception
             End Try
             sr.Close()

@@ -26,11 +26,11 @@ Partial Public Class frmMain
 
     Public Function GetPixelColor(x As Integer, y As Integer) As Color
         Dim hdc As IntPtr = GetWindowDC(IntPtr.Zero)
-        Dim getPixel_Renamed As UInteger = GetPixel(hdc, x, y)
+        Dim ColorRef As UInteger = GetPixel(hdc, x, y)
         Call ReleaseDC(IntPtr.Zero, hdc)
         ' GetPixel returns the colour as 0x00BBGGRR, so red is the low byte and blue the third.
         ' For example, &H336699 gives R=&H99, G=&H66, B=&H33.
-        Return Color.FromArgb(Int(getPixel_Renamed And &H000000FFL), Int((getPixel_Renamed And &H0000FF00L)) >> 8, Int((getPixel_Renamed And &H00FF0000L)) >> 16)
+        Return Color.FromArgb(ColorRef And &H000000FFL, (ColorRef And &H0000FF00L) >> 8, (ColorRef And &H00FF0000L) >> 16)
     End Function
 #End Region
 
