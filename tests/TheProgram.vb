@@ -185,12 +185,12 @@ Public Module TheProgram
     End Sub
 End Module
 
-''' <summary>Runs the test classes in the order of their names, and their tests likewise.</summary>
+''' <summary>Runs the test classes in the order of their names, CloseTests last, and their tests likewise.</summary>
 Public Class ByName
     Implements ITestCollectionOrderer, Sdk.ITestCaseOrderer
 
     Public Function OrderTestCollections(Collections As IEnumerable(Of Abstractions.ITestCollection)) As IEnumerable(Of Abstractions.ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
-        Return Collections.OrderBy(Function(c) c.DisplayName, StringComparer.Ordinal)
+        Return Collections.OrderBy(Function(c) c.DisplayName.EndsWith("." & NameOf(CloseTests))).ThenBy(Function(c) c.DisplayName, StringComparer.Ordinal)
     End Function
 
     Public Function OrderTestCases(Of TTestCase As Abstractions.ITestCase)(TestCases As IEnumerable(Of TTestCase)) As IEnumerable(Of TTestCase) Implements Sdk.ITestCaseOrderer.OrderTestCases

@@ -1,9 +1,9 @@
 ''' <summary>
-''' Job 15 and the click points: SelectMain reads the gray border of the active eye view on the
-''' screen and sends the Ctrl+Tabs that make the main view active; UpdateClickCoords puts the click
-''' points into the eye views of the simulator's window for each format.
+''' Head tracking and the click points: SelectMain reads the gray border of the active eye view on
+''' the screen and sends the Ctrl+Tabs that make the main view active; UpdateClickCoords puts the
+''' click points into the eye views of the simulator's window for each format.
 ''' </summary>
-Public Class Job15_HeadTrackingTests
+Public Class HeadTrackingTests
     Inherits ProgramTest
 
     <Theory>

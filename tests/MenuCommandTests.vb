@@ -1,8 +1,8 @@
 ''' <summary>
-''' Jobs 5 to 9 and 12: the simulator menu's commands and the program's list, which gives the same
+''' The simulator menu's commands and the program's list, which gives the same
 ''' command for the item of the same place.
 ''' </summary>
-Public Class Job05_MenuCommandTests
+Public Class MenuCommandTests
     Inherits ProgramTest
 
     <Fact>

@@ -1,5 +1,5 @@
-''' <summary>Job 11: 3D restarts by itself when another aircraft is loaded, unless told not to.</summary>
-Public Class Job11_AutoRestartTests
+''' <summary>3D restarts by itself when another aircraft is loaded, unless told not to.</summary>
+Public Class AutoRestartTests
     Inherits ProgramTest
 
     <Fact>

@@ -1,5 +1,5 @@
-''' <summary>Job 10: in 3D a camera change or zoom made in one eye view is applied to both, once.</summary>
-Public Class Job10_BothEyeViewsTests
+''' <summary>In 3D a camera change or zoom made in one eye view is applied to both, once.</summary>
+Public Class BothEyeViewsTests
     Inherits ProgramTest
 
     <Fact>

@@ -1,8 +1,7 @@
 ''' <summary>
-''' Job 16, closing the program, and job 2's quitting simulator. The simulator stays closed, so these
-''' run last.
+''' Closing the program, and the simulator quitting. The simulator stays closed, so these run last.
 ''' </summary>
-Public Class Job16_CloseTests
+Public Class CloseTests
     Inherits ProgramTest
 
     <Fact>

@@ -1,10 +1,10 @@
 Imports System.IO
 
 ''' <summary>
-''' Jobs 3 and 4: Start 3D lays out the eye views for the format, with the mode's FOV file and the
+''' Start 3D lays out the eye views for the format, with the mode's FOV file and the
 ''' offsets in the right eye's window; Stop 3D puts the standard FOV back.
 ''' </summary>
-Public Class Job03_Start3DTests
+Public Class Start3DTests
     Inherits ProgramTest
 
     <Fact>

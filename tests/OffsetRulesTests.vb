@@ -4,7 +4,7 @@ Imports System.IO
 ''' The rules under the offsets: BuildFLT's eye windows, ReadCamSP reading them back, the
 ''' per-aircraft override and the Aircraft3D.CFG round trip, on a flight in a folder of its own.
 ''' </summary>
-Public Class Job13_OffsetRulesTests
+Public Class OffsetRulesTests
     Implements IDisposable
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "FSXNative3D.Tests." & Guid.NewGuid().ToString("N"))
     Private ReadOnly Program As frmMain

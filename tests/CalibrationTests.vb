@@ -1,7 +1,7 @@
 Imports System.IO
 
-''' <summary>Job 13: the calibration tab, the user and per-aircraft offsets.</summary>
-Public Class Job13_CalibrationTests
+''' <summary>The calibration tab, the user and per-aircraft offsets.</summary>
+Public Class CalibrationTests
     Inherits ProgramTest
 
     <Fact>

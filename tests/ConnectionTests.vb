@@ -1,5 +1,5 @@
-''' <summary>Job 2: connecting and disconnecting by clicking the status label.</summary>
-Public Class Job02_ConnectionTests
+''' <summary>Connecting and disconnecting by clicking the status label.</summary>
+Public Class ConnectionTests
     Inherits ProgramTest
 
     <Fact>

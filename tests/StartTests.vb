@@ -1,7 +1,7 @@
 Imports System.IO
 
-''' <summary>Job 1, the start, and job 14, the setup tab saved to FSXNative3D.CFG.</summary>
-Public Class Job01_StartTests
+''' <summary>The start, and the setup tab saved to FSXNative3D.CFG.</summary>
+Public Class StartTests
     Inherits ProgramTest
 
     <Fact>
