@@ -211,8 +211,7 @@ Partial Public Class frmMain
             OriginalPointX = Cursor.Position.X
             OriginalPointY = Cursor.Position.Y
         Else
-            Dim CursorReturnPoint As New Point(OriginalPointX, OriginalPointY)
-            Cursor.Position = CursorReturnPoint
+            Cursor.Position = New Point(OriginalPointX, OriginalPointY)
         End If
 
     End Sub
